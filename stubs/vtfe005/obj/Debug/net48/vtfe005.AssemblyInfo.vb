@@ -15,7 +15,7 @@ Imports System.Reflection
 <Assembly: System.Reflection.AssemblyCompanyAttribute("vtfe005"),  _
  Assembly: System.Reflection.AssemblyConfigurationAttribute("Debug"),  _
  Assembly: System.Reflection.AssemblyFileVersionAttribute("1.0.0.0"),  _
- Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+0008257e0ed92473d1af8aeb168751f09f3cbd24"),  _
+ Assembly: System.Reflection.AssemblyInformationalVersionAttribute("1.0.0+534d9ba003a9ba59cb20c233fe022cc8782f2740"),  _
  Assembly: System.Reflection.AssemblyProductAttribute("vtfe005"),  _
  Assembly: System.Reflection.AssemblyTitleAttribute("vtfe005"),  _
  Assembly: System.Reflection.AssemblyVersionAttribute("1.0.0.0")> 
