@@ -45,10 +45,10 @@ Public Class ServiceTests
     ''' <summary>A plain connection file as the server's ID folder holds it, encrypted by the program with the client code.</summary>
     Shared Sub EcrireID(Code As String)
         Ecrire("ID/ID_CLI42.xml", New List(Of ParamConnexion) From {
-            New ParamConnexion("127.0.0.1", Environment.GetEnvironmentVariable("GENEVA_FTP_PORT"), "geneva", "geneva", "FTP"),
-            New ParamConnexion("127.0.0.1", Environment.GetEnvironmentVariable("GENEVA_SSL_PORT"), "geneva", "geneva", "SSL"),
-            New ParamConnexion("127.0.0.1", Environment.GetEnvironmentVariable("GENEVA_FTP_PORT"), "geneva", "geneva", "TLS"),
-            New ParamConnexion("127.0.0.1", Environment.GetEnvironmentVariable("GENEVA_SFTP_PORT"), "geneva", "geneva", "SFTP")})
+            New ParamConnexion("127.0.0.1", "2121", "geneva", "GenevaTest1", "FTP"),
+            New ParamConnexion("127.0.0.1", "9990", "geneva", "GenevaTest1", "SSL"),
+            New ParamConnexion("127.0.0.1", "2121", "geneva", "GenevaTest1", "TLS"),
+            New ParamConnexion("127.0.0.1", "2222", "geneva", "GenevaTest1", "SFTP")})
         Assert.Equal("OK", Crypto.Encrypt("ID_CLI42.xml", Code))
     End Sub
 
@@ -85,7 +85,7 @@ Public Class ServiceTests
         EcrireID("CLI42")
         Assert.Equal("OK", RecupListeID())
         Assert.Equal("SFTP", MonType)
-        Assert.Equal(Environment.GetEnvironmentVariable("GENEVA_SFTP_PORT"), MonPort)
+        Assert.Equal("2222", MonPort)
         Assert.Equal("127.0.0.1", MonHost)
     End Sub
 
