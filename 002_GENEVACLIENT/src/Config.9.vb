@@ -10,7 +10,6 @@ Imports vtfe005.DrawForm1
 Imports umm = vtfe005.UserModeManager
 
 Imports System.Reflection
-Imports System.Security.Cryptography
 Imports System.IO
 Imports System.Net.NetworkInformation
 
@@ -27,7 +26,6 @@ Partial Public Class config
 
 #Region "Module spécifique Test Ping pour récupérer Adresse IP"
 
-    Private Declare Function GetInputState Lib "user32" () As Integer
 
 #End Region
 

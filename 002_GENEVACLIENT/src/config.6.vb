@@ -10,8 +10,6 @@ Imports System.Net.Mail
 Partial Public Class config
     Inherits DevComponents.DotNetBar.Metro.MetroAppForm
 
-    Private Declare Function GetInputState Lib "user32" () As Integer
-
     ''' <summary>
     ''' Runs on a worker thread. methode is "manuel" for a user-launched run, and only then are
     ''' progress messages and the cursor shown. UI changes go through Invoke.
@@ -558,7 +556,7 @@ Partial Public Class config
 
                     If MonType = "SFTP" Then
 
-                        Using OpenConnexion As New Dart.Ssh.Sftp
+                        Dim OpenConnexion As New Dart.Ssh.Sftp : Using OpenConnexion
                             OpenConnexion = MaConnectionSFTP.Connection
 
                             If OpenConnexion.State = Dart.Ssh.ConnectionState.Running Then
@@ -573,7 +571,7 @@ Partial Public Class config
 
                     Else
 
-                        Using client As New Limilabs.FTP.Client.Ftp
+                        Dim client As New Limilabs.FTP.Client.Ftp : Using client
 
                             client = MaConnectionFTP.Connexion
 

@@ -7,12 +7,6 @@ Imports DevComponents.AdvTree
 Partial Public Class config
     Inherits DevComponents.DotNetBar.Metro.MetroAppForm
 
-    ''' <summary>
-    ''' Win32 call that returns nonzero when mouse or keyboard input is waiting in the calling
-    ''' thread's queue.
-    ''' </summary>
-    Private Declare Function GetInputState Lib "user32" () As Integer
-
 
     ''' <summary>
     ''' Handles one host address, given by its last octet, and is called once per octet. The UI is
