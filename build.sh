@@ -11,11 +11,12 @@ set +e
 stubs/servers.sh start || exit 1
 trap 'stubs/servers.sh stop' EXIT
 export MONO_IOMAP=all MONO_EVENTLOG_TYPE=local:$(mktemp -d)
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.4.1/tools/net452/xunit.console.exe)
+runner=$(ls -d ~/.nuget/packages/xunit.runner.console/2.4.1/tools/net452)
 passed=0 failed=0
 for dll in tests/*/bin/Debug/net48/*.Tests.dll; do
     rm -f "$dll.xml"
-    timeout 1500 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$dll.xml"
+    cp "$runner"/* "$(dirname "$dll")"    # the runner beside the programs: Application.StartupPath is theirs
+    timeout 1500 xvfb-run -a mono "$(dirname "$dll")/xunit.console.exe" "$dll" -noshadow -parallel none -xml "$dll.xml"
     p=$(grep -o -m1 ' passed="[0-9]*"' "$dll.xml" | tr -dc 0-9)
     f=$(grep -o -m1 ' failed="[0-9]*"' "$dll.xml" | tr -dc 0-9)
     e=$(grep -o -m1 ' errors="[0-9]*"' "$dll.xml" | tr -dc 0-9)
