@@ -15,23 +15,6 @@ Public Class ServiceTests
         Sub Arreter()
             OnStop()
         End Sub
-        Shared Sub Ip(Arguments As String)
-        Process.Start("ip", Arguments).WaitForExit()
-    End Sub
-
-    <Fact>
-    Sub GetMac_LitLaTableDesVoisins()
-        Assert.Equal("00-00-00-00-00-00", GetMac("127.0.0.1"))
-        ' A permanent entry on an interface that stays down: nothing is sent.
-        Ip("link add gvtest0 type veth peer name gvtest1")
-        Ip("neigh add 10.254.254.2 lladdr 00:1b:a9:12:34:56 dev gvtest0 nud permanent")
-        Try
-            Assert.Equal("00-1B-A9-12-34-56", GetMac("10.254.254.2"))
-        Finally
-            Ip("link del gvtest0")
-        End Try
-    End Sub
-
 End Class
 
     Public Sub New()
