@@ -15,7 +15,7 @@ Public Class ServiceTests
         Sub Arreter()
             OnStop()
         End Sub
-End Class
+    End Class
 
     Public Sub New()
         If Directory.Exists(Geneva) Then Directory.Delete(Geneva, True)
