@@ -8,8 +8,8 @@ Partial Public Class config
 
 
     ''' <summary>
-    ''' Only "SSL" reads TabSSL. FTP, TLS and SFTP all read column 0 of TabFTP, in which rows 0–4
-    ''' are host, port, login, password and type. The combo indices 0–3 must keep this order. Any
+    ''' Each type reads column 0 of its own table (TabFTP, TabSSL, TabTLS, TabSFTP), in which rows
+    ''' 0–4 are host, port, login, password and type. The combo indices 0–3 must keep this order. Any
     ''' other ParamTypeFTP leaves the Mon* values as they were, and the boxes below show them.
     ''' </summary>
     Public Sub InvokeModifParam()
@@ -29,18 +29,18 @@ Partial Public Class config
             MonType = TabSSL(4, 0)
         ElseIf ParamTypeFTP = "TLS" Then
             FTPSecurite.SelectedIndex = 2
-            MonHost = TabFTP(0, 0)
-            MonPort = TabFTP(1, 0)
-            MonLogin = TabFTP(2, 0)
-            MonPassWord = TabFTP(3, 0)
-            MonType = TabFTP(4, 0)
+            MonHost = TabTLS(0, 0)
+            MonPort = TabTLS(1, 0)
+            MonLogin = TabTLS(2, 0)
+            MonPassWord = TabTLS(3, 0)
+            MonType = TabTLS(4, 0)
         ElseIf ParamTypeFTP = "SFTP" Then
             FTPSecurite.SelectedIndex = 3
-            MonHost = TabFTP(0, 0)
-            MonPort = TabFTP(1, 0)
-            MonLogin = TabFTP(2, 0)
-            MonPassWord = TabFTP(3, 0)
-            MonType = TabFTP(4, 0)
+            MonHost = TabSFTP(0, 0)
+            MonPort = TabSFTP(1, 0)
+            MonLogin = TabSFTP(2, 0)
+            MonPassWord = TabSFTP(3, 0)
+            MonType = TabSFTP(4, 0)
         End If
 
 
