@@ -359,6 +359,7 @@ Partial Public Class config
                         End Using
                     Else
                         Using ftpTest As New Ftp
+                            AddHandler ftpTest.ServerCertificateValidate, AddressOf ValidateCerificate
 
                             If MonType = "FTP" Then
                                 ftpTest.Connect(IpServ.Text, PortServ.Text, False)

@@ -222,13 +222,12 @@ Public Class ServeurTests
                 "<Machine ip=""127.0.0.2"" loc=""Hall"" modele=""TASKalfa 3253ci""/><Parametre crypt=""1"" scan=""1"" anonyme=""0""/></Modif>")
         Using C As New Client(Machines())
             C.Sur(Sub() C.Fenetre.EnvoiDonnees.PerformClick())
-            Dim P As Parametres = Nothing
+            ' Both files are written again by the report's thread: read them until the changes show.
+            Dim Attendus = {"<CodeCli>CLI43</CodeCli>", "<VilleCli>LYON</VilleCli>", "<MailCli>x@y.fr</MailCli>", "<TransfertCrypted>1</TransfertCrypted>", "<AutoScan>1</AutoScan>", "<ModeAnonyme>0</ModeAnonyme>", "<Localisation>HALL</Localisation>"}
             Client.Attendre(Function()
-                                P = Client.Lire(Of Parametres)(Path.Combine(Client.Commun, "Param", "Parametres.xml"))(0)
-                                Return P.ModeAnonyme = "0"
+                                Dim Lu = File.ReadAllText(Path.Combine(Client.Commun, "Param", "Parametres.xml")) & File.ReadAllText(Path.Combine(Client.Commun, "Machines", "ListeMachines.xml"))
+                                Return Attendus.All(Function(A) Lu.Contains(A))
                             End Function)
-            Assert.Equal({"CLI43", "LYON", "x@y.fr", "1", "1", "0"}, {P.CodeCli, P.VilleCli, P.MailCli, P.TransfertCrypted, P.AutoScan, P.ModeAnonyme})
-            Assert.Contains("<Localisation>HALL</Localisation>", File.ReadAllText(Path.Combine(Client.Commun, "Machines", "ListeMachines.xml")))
             Assert.False(File.Exists(Distant("MODIFICATION", Client.Code & ".xml")))
         End Using
     End Sub
