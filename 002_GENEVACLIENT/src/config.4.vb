@@ -284,7 +284,7 @@ Partial Public Class config
                                 ' stays False, and the final status and machine-data thread run as
                                 ' if the download had succeeded.
                                 If FileInfo.Length = 0 Then
-                                    My.Computer.FileSystem.DeleteFile(CheminAppData & "\ZalbeTra\Geneva\tempMIB\" & MIBFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently)
+                                    My.Computer.FileSystem.DeleteFile(CheminAppData & "\ZalbeTra\Geneva\tempMIB\" & MIBFile, FileIO.UIOption.OnlyErrorDialogs, FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                                     erreur("- Erreur x01013b impossible de télécharger le fichier MIB (fichier vide) " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                                     If methodman = "manuel" Then
                                         ErrDownFile = True

@@ -194,7 +194,7 @@ Partial Public Class config
 
             For Each myfile As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp3", SearchOption.SearchTopLevelOnly, "*.xml")
                 If fileInfo.Length = 0 Then
-                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
             Next
@@ -336,7 +336,7 @@ Partial Public Class config
             ' Parameters are saved and the request file is deleted only when no exception
             ' occurred. After an error the file stays in place.
             EnregistrerListeParametres()
-            My.Computer.FileSystem.DeleteFile(file, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+            My.Computer.FileSystem.DeleteFile(file, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
 
         Catch ex As Exception
             erreur("- Erreur x01552 modification a distance du nom du client [" & ex.Message & "] " & Date.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -357,12 +357,12 @@ Partial Public Class config
             Dim fileInfo As New FileInfo(fileToRecupMib)
             ' Any XML left over in MibGet is removed before this request is read.
             For Each myfile As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\MibGet", SearchOption.SearchTopLevelOnly, "*.xml")
-                My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
             Next
 
             For Each myfile As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp2", SearchOption.SearchTopLevelOnly, "*.xml")
                 If fileInfo.Length = 0 Then
-                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
             Next
@@ -370,7 +370,7 @@ Partial Public Class config
             doc.Load(fileToRecupMib)
             Dim elemList As XmlNodeList = doc.DocumentElement.GetElementsByTagName("Machine")
             If elemList.Count <> 1 Then
-                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                 Exit Sub
             Else
                 ' Five attributes are expected, in this order: address, machine name, start OID,
@@ -382,18 +382,18 @@ Partial Public Class config
                     VersionSnmp = elemList.Item(0).Attributes.Item(3).Value
                     CommunauteSnmp = elemList.Item(0).Attributes.Item(4).Value
                 Else
-                    My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
             End If
             If AdresseSnmp = "" Or AdresseSnmp = "0" Or AdresseSnmp = Nothing Then
-                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                 Exit Sub
             End If
 
             ' Addresses without a dot, such as bare host names or IPv6 addresses, are rejected.
             If AdresseSnmp.Contains(".") = False Then
-                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                 Exit Sub
             End If
 
@@ -439,7 +439,7 @@ Partial Public Class config
 
                 Dim agent2 As New SimpleSnmp(AdresseSnmp, CommunauteSnmp)
                 If Not agent2.Valid Then
-                    My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                    My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
 
@@ -500,9 +500,9 @@ Partial Public Class config
                 File.Delete(CheminAppData & "\ZalbeTra\Geneva\MibGet\" & Nomfichier)
                 ' The request file is removed after a reachable device is processed, and also when
                 ' the ping fails. After an exception it is kept.
-                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
             Else
-                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently)
+                My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
             End If
         Catch ex As Exception
             If sw2 IsNot Nothing Then sw2.Close()

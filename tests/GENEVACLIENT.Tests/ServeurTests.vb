@@ -217,6 +217,17 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
+    Sub C18_DemandeMalFormeeSupprimeeSansTraitement()
+        Deposer("MIB_RECUP_MANUEL/" & Client.Code & ".xml", "<Demande><Machine ip=""127.0.0.4""/></Demande>")
+        Using C As New Client(Machines())
+            C.Sur(Sub() C.Fenetre.EnvoiDonnees.PerformClick())
+            Attendu("MACHINES", Client.Code & ".xml")
+            Client.Attendre(Function() Not File.Exists(Path.Combine(Client.Geneva, "temp2", Client.Code & ".xml")))
+            Assert.Empty(Directory.GetFiles(Distant("MIB_RECUP_MANUEL")))
+        End Using
+    End Sub
+
+    <Fact>
     Sub C19_ModificationDistante()
         Deposer("MODIFICATION/" & Client.Code & ".xml", "<Modif><Client code=""CLI43"" ville=""LYON"" mail=""x@y.fr""/>" &
                 "<Machine ip=""127.0.0.2"" loc=""Hall"" modele=""TASKalfa 3253ci""/><Parametre crypt=""1"" scan=""1"" anonyme=""0""/></Modif>")
