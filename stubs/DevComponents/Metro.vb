@@ -66,6 +66,23 @@ Namespace DotNetBar.Metro
             End Set
         End Property
 
+        Private _windowState As FormWindowState = FormWindowState.Normal
+
+        ''' <summary>
+        ''' Under Mono with no window manager (Xvfb), a shown window cannot be iconified, so
+        ''' Form.WindowState reads back Normal after Minimized is set. The form reports the state it
+        ''' was last given.
+        ''' </summary>
+        Public Shadows Property WindowState As FormWindowState
+            Get
+                Return _windowState
+            End Get
+            Set(value As FormWindowState)
+                _windowState = value
+                MyBase.WindowState = value
+            End Set
+        End Property
+
         Protected Overrides ReadOnly Property CreateParams As CreateParams
             Get
                 Const WS_EX_APPWINDOW As Integer = &H40000
