@@ -16,19 +16,37 @@ Public Class FenetreTests
                                 Nothing, {If(e, EventArgs.Empty).GetType}, Nothing).Invoke(Objet, {If(e, EventArgs.Empty)})
     End Sub
 
-    ''' <summary>Runs Action on the forms' thread; the modal box it opens is answered with Reponse. Returns the box's caption.</summary>
-    Shared Function Repondre(C As Client, Action As Action, Reponse As DialogResult) As String
+    ''' <summary>
+    ''' Runs Action on the forms' thread and answers each modal box it opens in turn: a DialogResult
+    ''' closes a message box with it, a file name is typed in a file dialog and opened. Returns the first caption.
+    ''' </summary>
+    Shared Function Repondre(C As Client, Action As Action, ParamArray Reponses As Object()) As String
         Dim Appel = C.Fenetre.BeginInvoke(Action)
-        Dim Boite As Form = Nothing
-        Client.Attendre(Function()
-                            Boite = C.Sur(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(F) F.Modal))
-                            Return Boite IsNot Nothing
-                        End Function)
-        Dim Titre = C.Sur(Function() Boite.Text)
-        C.Sur(Sub() Boite.DialogResult = Reponse)
+        Dim Boite As Form = Nothing, Titre As String = Nothing
+        For Each Reponse In Reponses
+            Dim Avant = Boite
+            Client.Attendre(Function()
+                                Boite = C.Sur(Function() Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(B) B.Modal And B.Visible And B IsNot Avant))
+                                Return Boite IsNot Nothing
+                            End Function)
+            If Titre Is Nothing Then Titre = C.Sur(Function() Boite.Text)
+            C.Sur(Sub()
+                      If TypeOf Reponse Is DialogResult Then
+                          Boite.DialogResult = CType(Reponse, DialogResult)
+                      Else
+                          Boite.Controls.OfType(Of ComboBox).First(Function(B) B.GetType Is GetType(ComboBox) And B.Text = "").Text = CStr(Reponse)
+                          Boite.Controls.OfType(Of Button).First(Function(B) B.Text = "Open").PerformClick()
+                      End If
+                  End Sub)
+        Next
         C.Fenetre.EndInvoke(Appel)
         Return Titre
     End Function
+
+    ''' <summary>Clicks a tab of the window as the user does.</summary>
+    Shared Sub Onglet(Item As DevComponents.DotNetBar.Metro.MetroTabItem)
+        CType(Item.GetType.GetField("TabButton", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Item), RadioButton).PerformClick()
+    End Sub
 
     <Fact>
     Sub C2_MotDePasseIconeFermeture()
@@ -199,6 +217,90 @@ Public Class FenetreTests
 
     <Fact>
     Sub C23_ImportEtExport()
+        Dim Bureau = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
+        Dim Copie = Path.Combine(Bureau, "ListeMachines.xml"), Liste = Path.Combine(Client.Commun, "Machines", "ListeMachines.xml")
+        Dim Fichier = Path.Combine(Path.GetTempPath, "import-c23.xml"), Abime = Path.Combine(Path.GetTempPath, "abime-c23.xml")
+        Directory.CreateDirectory(Bureau)
+        File.Delete(Copie)
+        Client.Ecrire(Fichier, New List(Of Machines) From {New Machines("127.0.0.5", "00-00-00-00-00-00", "RICOH MP C3004", "Hall", "public", "Manuel", "01-12-2026", "v2", "RICOH")})
+        File.WriteAllText(Abime, "<ArrayOfMachines><Machines>")
+        Using C As New Client(AddressOf DemarrageTests.PreparerMachinesEtMarques)
+            Dim F = C.Fenetre
+            C.Sur(Sub()
+                      mdp.MotDePasse.Text = "12345678"
+                      Onglet(F.MetroTabItem1)
+                  End Sub)
+            C.Sur(Sub() F.ExportMachine.PerformClick())
+            Assert.Equal(File.ReadAllText(Liste), File.ReadAllText(Copie))
+            C.Sur(Sub() F.ExportMachine.PerformClick())
+            Assert.EndsWith("Export des machines: NG", C.Sur(Function() F.AffichLogTest.Text).TrimEnd)
+            File.Delete(Copie)
+            ' Confirmation, then the chosen file replaces the table and the saved list.
+            Repondre(C, Sub() F.ImportMachine.PerformClick(), DialogResult.Yes, Fichier)
+            Assert.Equal("127.0.0.5", C.Sur(Function() F.TableauImp.Nodes.Cast(Of DevComponents.AdvTree.Node).Single.Text))
+            Assert.Equal("127.0.0.5", Client.Lire(Of Machines)(Liste).Single.Ip)
+            ' A broken file empties both.
+            Repondre(C, Sub() F.ImportMachine.PerformClick(), DialogResult.Yes, Abime)
+            Assert.Equal(0, C.Sur(Function() F.TableauImp.Nodes.Count))
+            Assert.False(File.Exists(Liste))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub C24_C25_LogEtAssistance()
+        Dim Trace = Path.Combine(Path.GetTempPath, "c24-trace.txt")
+        Dim Support = Path.Combine(Application.StartupPath, "support")
+        File.Delete(Trace)
+        Try
+            Using C As New Client
+                Dim F = C.Fenetre
+                Dim Log = Path.Combine(Client.Geneva, "log", "LogFile" & DateTime.Now.ToString("M-yyyy") & ".txt")
+                ' This Mono hands a file that is not executable to no opener, so the log and the support
+                ' program are scripts that record the path they are started by.
+                For Each Programme In {Log, Path.Combine(Directory.CreateDirectory(Support).FullName, "Assistance Geneva.exe")}
+                    File.WriteAllText(Programme, "#!/bin/sh" & vbLf & "echo ""$0"" >> " & Trace & vbLf & "exit" & vbLf)
+                    Diagnostics.Process.Start("chmod", "+x """ & Programme & """").WaitForExit()
+                Next
+                C.Sur(Sub()
+                          mdp.MotDePasse.Text = "12345678"
+                          Onglet(F.MetroTabItem1)
+                      End Sub)
+                C.Sur(Sub() Lever(F.LogDetail, "LinkClicked", New LinkLabelLinkClickedEventArgs(F.LogDetail.Links(0))))
+                Client.Attendre(Function() File.Exists(Trace))
+                Assert.EndsWith("log/LogFile" & DateTime.Now.ToString("M-yyyy") & ".txt", File.ReadAllText(Trace).Trim.Replace("\", "/"))
+                File.Delete(Log)
+                Assert.Equal("Info", Repondre(C, Sub() Lever(F.LogDetail, "LinkClicked", New LinkLabelLinkClickedEventArgs(F.LogDetail.Links(0))), DialogResult.OK))
+                File.Delete(Trace)
+                C.Sur(Sub() F.Teamviewer.PerformClick())
+                Client.Attendre(Function() File.Exists(Trace))
+                Assert.EndsWith("support/Assistance Geneva.exe", File.ReadAllText(Trace).Trim.Replace("\", "/"))
+            End Using
+        Finally
+            Directory.Delete(Support, True)
+        End Try
+    End Sub
+
+    <Fact>
+    Sub C26_BullesEtLicencie()
+        Using C As New Client
+            Dim F = C.Fenetre
+            Dim Fenetre = GetType(ToolTip).GetField("tooltip_window", BindingFlags.Instance Or BindingFlags.NonPublic)
+            C.Sur(Sub() mdp.MotDePasse.Text = "12345678")
+            For Each Bulle In {({F.PictureBox2, F.BalloonTip1, F.MetroTabItem2}), ({F.PictureBox3, F.BalloonTip2, F.MetroTabItem3})}
+                C.Sur(Sub()
+                          Onglet(CType(Bulle(2), DevComponents.DotNetBar.Metro.MetroTabItem))
+                          Lever(Bulle(0), "MouseEnter")
+                      End Sub)
+                Assert.True(C.Sur(Function() CType(Fenetre.GetValue(Bulle(1)), Control).Visible))
+                C.Sur(Sub() Lever(Bulle(0), "MouseLeave"))
+                Assert.False(C.Sur(Function() CType(Fenetre.GetValue(Bulle(1)), Control).Visible))
+            Next
+            C.Sur(Sub()
+                      F.EntBeneficiaire.Text = "?"
+                      Onglet(F.MetroTabItem1)
+                  End Sub)
+            Assert.Equal("", C.Sur(Function() F.EntBeneficiaire.Text))
+        End Using
     End Sub
 
 End Class
