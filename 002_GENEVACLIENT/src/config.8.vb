@@ -221,6 +221,7 @@ Partial Public Class config
                                 If DriverDetection Then
 
                                     Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                    Me.Invoke(New DelegateMachineFound(AddressOf InvokeMachineFound))
 
                                 End If
 
@@ -270,6 +271,7 @@ Partial Public Class config
                                     If DriverDetection Then
 
                                         Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                        Me.Invoke(New DelegateMachineFound(AddressOf InvokeMachineFound))
 
                                     End If
 
