@@ -80,7 +80,7 @@ Public Class ImprimantesTests
         Using C = Demarrer({"127.0.0.3 00-1B-A9-12-34-56"}, IpFin:="127.0.0.5", Mois:="13")
             Dim F = C.Fenetre
             C.Sur(Sub() Lever(F.Timer1, "Tick"))
-            Client.Attendre(Function() File.ReadAllText(Liste).Contains("TASKalfa 3253ci") And File.ReadAllText(Liste).Contains("KONICA"))
+            Client.Attendre(Function() Lignes(C).Length = 2 AndAlso Lignes(C).All(Function(L) L.Contains("|Auto|")))
             Assert.Equal({"127.0.0.2|00-00-00-00-00-00|TASKalfa 3253ci||Auto|-1",
                           "127.0.0.3|00-00-00-00-00-00|KONICA MINOLTA bizhub C258||Auto|-1"}, Lignes(C).OrderBy(Function(L) L).ToArray)
         End Using
