@@ -62,8 +62,23 @@ Public Class ImprimantesTests
             Dim F = C.Fenetre
             C.Sur(Sub() F.DetectionMachine.PerformClick())
             Assert.False(C.Sur(Function() F.DetectionMachine.Enabled Or F.Valider.Enabled))
-            Client.Attendre(Function() C.Sur(Function() F.ProgressBar.Value) > 0)
-            Client.Attendre(Function() C.Sur(Function() F.DetectionMachine.Enabled And F.Valider.Enabled And F.ListeMarques.Enabled), 120)
+            ' The bar moves while the 254 addresses are scanned, until the buttons come back.
+            Dim Vu = 0, Fin = DateTime.Now.AddSeconds(120)
+            While Not C.Sur(Function() F.DetectionMachine.Enabled And F.Valider.Enabled And F.ListeMarques.Enabled)
+                Assert.True(DateTime.Now < Fin)
+                Vu = Math.Max(Vu, C.Sur(Function() F.ProgressBar.Value))
+                Thread.Sleep(20)
+            End While
+            Assert.True(Vu > 50)
+            ' The last address's work item ends the scan without waiting for the others: a mark queued after them.
+            Dim Libres, Max, Ports As Integer, Marque As New ManualResetEvent(False)
+            C.Sur(Sub() ThreadPool.QueueUserWorkItem(Sub(Etat) Marque.Set()))
+            Client.Attendre(Function()
+                                If Not Marque.WaitOne(0) Then Return False
+                                ThreadPool.GetAvailableThreads(Libres, Ports)
+                                ThreadPool.GetMaxThreads(Max, Ports)
+                                Return Libres = Max + CInt(Thread.CurrentThread.IsThreadPoolThread)
+                            End Function)
             Client.Attendre(Function() Lignes(C).Length = 3)
             ' 127.0.0.4 answers v1 only, 127.0.0.5 is a RICOH, unchecked in the brand list.
             Assert.Equal({"127.0.1.5|00-00-00-00-00-00|Ancien|Accueil|Manuel|0",
@@ -80,7 +95,7 @@ Public Class ImprimantesTests
         Using C = Demarrer({"127.0.0.3 00-1B-A9-12-34-56"}, IpFin:="127.0.0.5", Mois:="13")
             Dim F = C.Fenetre
             C.Sur(Sub() Lever(F.Timer1, "Tick"))
-            Client.Attendre(Function() File.ReadAllText(Liste).Contains("TASKalfa 3253ci") And File.ReadAllText(Liste).Contains("KONICA"))
+            Client.Attendre(Function() Lignes(C).Length = 2 AndAlso Lignes(C).All(Function(L) L.Contains("|Auto|")))
             Assert.Equal({"127.0.0.2|00-00-00-00-00-00|TASKalfa 3253ci||Auto|-1",
                           "127.0.0.3|00-00-00-00-00-00|KONICA MINOLTA bizhub C258||Auto|-1"}, Lignes(C).OrderBy(Function(L) L).ToArray)
         End Using
