@@ -76,8 +76,11 @@ Public Class FenetreTests
                       F.WindowState = FormWindowState.Minimized
                       mdp.WindowState = FormWindowState.Minimized
                   End Sub)
-            C.Sur(Sub() F.FermerAppli.PerformClick())
-            Client.Attendre(Function() F.IsDisposed And mdp.IsDisposed)
+            ' Fermer does nothing while a save is under way (ExecEnCours): clicked again until it quits.
+            Client.Attendre(Function()
+                                If Not F.IsDisposed Then C.Sur(Sub() If Not F.IsDisposed Then F.FermerAppli.PerformClick())
+                                Return F.IsDisposed And mdp.IsDisposed
+                            End Function)
         Finally
             If Not F.IsDisposed Then C.Dispose()
         End Try
