@@ -112,10 +112,10 @@ Public ParamAutoScan As String
 Public ParamCrypted As String
 Public ParamAnonyme As String
 Public ParamTypeFTP As String
-Public ParamProxyId As String
-Public ParamProxyMdp As String
+Public ParamProxyId As String = ""
+Public ParamProxyMdp As String = ""
 Public ParamProxyAdr As String
-Public ParamProxyPort As String
+Public ParamProxyPort As String = "80"
 Public ParamProxyType As String
 Public ParamProxyActiv As String
 

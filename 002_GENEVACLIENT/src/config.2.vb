@@ -321,7 +321,8 @@ Partial Public Class config
             ' Nothing is downloaded when no ID file is present.
             If System.IO.File.Exists(IdClient) Then
                 If MonType = "SFTP" Then
-                    Dim MonSFTP As New Sftp() : Using MonSFTP
+                    Dim MonSFTP As New Sftp()
+                    Using MonSFTP
                         MonSFTP = MaConnectionSFTP.Connection
                         If Not (MonSFTP.State = Dart.Ssh.ConnectionState.Ready) Then
                             erreur("- Erreur x006777 impossible de se connecter au serveur SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -387,7 +388,8 @@ Partial Public Class config
                         MonSFTP.Close()
                     End Using
                 Else
-                    Dim MonFTP As New Ftp : Using MonFTP
+                    Dim MonFTP As New Ftp
+                    Using MonFTP
                         MonFTP = MaConnectionFTP.Connexion
                         If MonFTP.Connected = False Then
                             erreur("- Erreur x0067771 impossible de se connecter au serveur FTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)

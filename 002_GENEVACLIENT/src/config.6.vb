@@ -556,7 +556,8 @@ Partial Public Class config
 
                     If MonType = "SFTP" Then
 
-                        Dim OpenConnexion As New Dart.Ssh.Sftp : Using OpenConnexion
+                        Dim OpenConnexion As New Dart.Ssh.Sftp
+                        Using OpenConnexion
                             OpenConnexion = MaConnectionSFTP.Connection
 
                             If OpenConnexion.State = Dart.Ssh.ConnectionState.Running Then
@@ -571,7 +572,8 @@ Partial Public Class config
 
                     Else
 
-                        Dim client As New Limilabs.FTP.Client.Ftp : Using client
+                        Dim client As New Limilabs.FTP.Client.Ftp
+                        Using client
 
                             client = MaConnectionFTP.Connexion
 

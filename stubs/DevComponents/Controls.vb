@@ -12,6 +12,17 @@ Namespace DotNetBar.Controls
         Public Property DisabledBackColor As Color
         Public Property PreventEnterBeep As Boolean
         Public Property WatermarkEnabled As Boolean = True
+
+        ''' <summary>Setting the text forgets the undo step, as the Windows edit control does.</summary>
+        Public Overrides Property Text As String
+            Get
+                Return MyBase.Text
+            End Get
+            Set(value As String)
+                MyBase.Text = value
+                ClearUndo()
+            End Set
+        End Property
     End Class
 
     Public Class RichTextBoxEx

@@ -30,7 +30,13 @@ Public Class Client
         Fil = New Thread(AddressOf Program.Main)
         Fil.SetApartmentState(ApartmentState.STA)
         Fil.Start()
-        Attendre(Function() Application.OpenForms.OfType(Of config).Any(Function(F) F.IsHandleCreated))
+        Attendre(Function()
+                     Try
+                         Return Application.OpenForms.OfType(Of config).Any(Function(F) F.IsHandleCreated)
+                     Catch ex As InvalidOperationException ' a form opening meanwhile on the forms' thread
+                         Return False
+                     End Try
+                 End Function)
         Fenetre = Application.OpenForms.OfType(Of config).First
     End Sub
 

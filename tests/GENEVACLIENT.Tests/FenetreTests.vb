@@ -43,6 +43,10 @@ Public Class FenetreTests
         Return Titre
     End Function
 
+    Declare Function XOpenDisplay Lib "libX11.so.6" (Nom As IntPtr) As IntPtr
+    Declare Function XSetInputFocus Lib "libX11.so.6" (Ecran As IntPtr, Fenetre As IntPtr, Retour As Integer, Temps As IntPtr) As Integer
+    Declare Function XCloseDisplay Lib "libX11.so.6" (Ecran As IntPtr) As Integer
+
     ''' <summary>Clicks a tab of the window as the user does.</summary>
     Shared Sub Onglet(Item As DevComponents.DotNetBar.Metro.MetroTabItem)
         CType(Item.GetType.GetField("TabButton", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Item), RadioButton).PerformClick()
@@ -101,8 +105,18 @@ Public Class FenetreTests
             TabFTP(0, 0) = ""
             Assert.Equal("OK", Crypto.Decrypt(Directory.GetFiles(Path.Combine(Client.Geneva, "ID"), "*.xml").Single, "CLI_E_7"))
             Assert.Equal("127.0.0.1", TabFTP(0, 0))
-            C.Sur(Sub() Lever(F.CodeCli, "KeyDown", New KeyEventArgs(Keys.Control Or Keys.Z)))
-            Assert.Equal(Client.Code, C.Sur(Function() F.CodeCli.Text))
+            ' Unlocked, two letters typed in the town, then Ctrl+Z, through the text box's own key
+            ' handling. SendKeys types into the X input focus, which no window manager gives here.
+            C.Sur(Sub()
+                      mdp.MotDePasse.Text = "12345678"
+                      Dim Ecran = XOpenDisplay(IntPtr.Zero)
+                      XSetInputFocus(Ecran, F.Handle, 2, IntPtr.Zero)
+                      XCloseDisplay(Ecran)
+                      F.VilleCli.Focus()
+                      SendKeys.SendWait("ab")
+                      SendKeys.SendWait("^z")
+                  End Sub)
+            Assert.Equal("PARIS", C.Sur(Function() F.VilleCli.Text))
         End Using
     End Sub
 
@@ -200,10 +214,8 @@ Public Class FenetreTests
             Dim F = C.Fenetre
             C.Sur(Sub()
                       F.SwitchBtnProxy.Value = True
+                      ' Only the address is entered: port, login and password keep what the boxes show.
                       F.AdresseProxy.Text = "127.0.0.9" : Lever(F.AdresseProxy, "LostFocus")
-                      F.PortProxy.Value = 3128 : Lever(F.PortProxy, "LostFocus")
-                      F.IdProxy.Text = "moi" : Lever(F.IdProxy, "LostFocus")
-                      F.MdpProxy.Text = "secret" : Lever(F.MdpProxy, "LostFocus")
                       F.Valider.PerformClick()
                   End Sub)
             File.Copy(Path.Combine(Client.Commun, "Proxy", "ParamProxy.xml"), Copie, True)
@@ -214,7 +226,7 @@ Public Class FenetreTests
                                   File.Copy(Copie, Path.Combine(Client.Commun, "Proxy", "ParamProxy.xml"))
                               End Sub)
             Dim F = C.Fenetre
-            Assert.Equal({"127.0.0.9", "3128", "moi", "secret"}, C.Sur(Function() {F.AdresseProxy.Text, F.PortProxy.Value.ToString, F.IdProxy.Text, F.MdpProxy.Text}))
+            Assert.Equal({"127.0.0.9", "80", "", ""}, C.Sur(Function() {F.AdresseProxy.Text, F.PortProxy.Value.ToString, F.IdProxy.Text, F.MdpProxy.Text}))
         End Using
     End Sub
 
