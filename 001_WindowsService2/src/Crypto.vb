@@ -32,11 +32,9 @@ Public Class Crypto
             hashMD5 = MD5Hash(vtfe004.DrawForm1.BitMap05(54))
             DES.Key = hashMD5
             DES.Mode = CipherMode.ECB
-            SecretString = System.IO.File.ReadAllText(FileXmlToEncrypt)
-            Dim Buffer As Byte() = System.Text.ASCIIEncoding.ASCII.GetBytes(SecretString)
+            Dim Buffer As Byte() = System.IO.File.ReadAllBytes(FileXmlToEncrypt)
             temp = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
             '---------------------END CRYPTAGE --------------------------
-            System.IO.File.Delete(FileXmlToEncrypt)
             Dim iMax As Integer
             Dim sVar, sMsg As String
             Dim iCount, iVar As Integer
@@ -47,6 +45,7 @@ Public Class Crypto
                 iVar = iVar + Asc(sVar.Chars(iCount))
             Next iCount
             System.IO.File.WriteAllText(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\temp\CryptedX" & sVar.Chars(0) & sVar.Chars(iCount - 1) & iVar & ".xml", temp)
+            System.IO.File.Delete(FileXmlToEncrypt)
 
             Return "OK"
         Catch ex As Exception
@@ -77,13 +76,13 @@ Public Class Crypto
             idxMin = 0
             Dim Buffer As Byte()
             For idxMin = idxMin To idxMax
-                Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabFTP(idxMin, 0))
+                Buffer = System.Text.Encoding.UTF8.GetBytes(TabFTP(idxMin, 0))
                 TabFTP(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
-                Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabSSL(idxMin, 0))
+                Buffer = System.Text.Encoding.UTF8.GetBytes(TabSSL(idxMin, 0))
                 TabSSL(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
-                Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabTLS(idxMin, 0))
+                Buffer = System.Text.Encoding.UTF8.GetBytes(TabTLS(idxMin, 0))
                 TabTLS(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
-                Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabSFTP(idxMin, 0))
+                Buffer = System.Text.Encoding.UTF8.GetBytes(TabSFTP(idxMin, 0))
                 TabSFTP(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
 
             Next idxMin
@@ -122,9 +121,9 @@ Public Class Crypto
             Dim Buffer As Byte()
             Dim CrypteMemo As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
-            Dim xmlSearializeRead As New StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\ID\" & FileXmlToEncrypt, Encoding.UTF8)
-            CrypteMemo = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
-            xmlSearializeRead.Close()
+            Using xmlSearializeRead As New StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\ID\" & FileXmlToEncrypt, Encoding.UTF8)
+                CrypteMemo = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
+            End Using
 
             hashMD5 = MD5Hash(CodeCliInitial)
             DES.Key = hashMD5
@@ -140,7 +139,7 @@ Public Class Crypto
                         TabFTP(4, 0) = p.Type
                         idxMax = 4 : idxMin = 0
                         For idxMin = idxMin To idxMax
-                            Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabFTP(idxMin, 0))
+                            Buffer = System.Text.Encoding.UTF8.GetBytes(TabFTP(idxMin, 0))
                             TabFTP(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next idxMin
                         SauvegardeCrypt.Add(New ParamConnexion(TabFTP(0, 1), TabFTP(1, 1), TabFTP(2, 1), TabFTP(3, 1), TabFTP(4, 1)))
@@ -152,7 +151,7 @@ Public Class Crypto
                         TabSSL(4, 0) = p.Type
                         idxMax = 4 : idxMin = 0
                         For idxMin = idxMin To idxMax
-                            Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabSSL(idxMin, 0))
+                            Buffer = System.Text.Encoding.UTF8.GetBytes(TabSSL(idxMin, 0))
                             TabSSL(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next idxMin
                         SauvegardeCrypt.Add(New ParamConnexion(TabSSL(0, 1), TabSSL(1, 1), TabSSL(2, 1), TabSSL(3, 1), TabSSL(4, 1)))
@@ -164,7 +163,7 @@ Public Class Crypto
                         TabTLS(4, 0) = p.Type
                         idxMax = 4 : idxMin = 0
                         For idxMin = idxMin To idxMax
-                            Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabTLS(idxMin, 0))
+                            Buffer = System.Text.Encoding.UTF8.GetBytes(TabTLS(idxMin, 0))
                             TabTLS(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next idxMin
                         SauvegardeCrypt.Add(New ParamConnexion(TabTLS(0, 1), TabTLS(1, 1), TabTLS(2, 1), TabTLS(3, 1), TabTLS(4, 1)))
@@ -176,7 +175,7 @@ Public Class Crypto
                         TabSFTP(4, 0) = p.Type
                         idxMax = 4 : idxMin = 0
                         For idxMin = idxMin To idxMax
-                            Buffer = System.Text.ASCIIEncoding.ASCII.GetBytes(TabSFTP(idxMin, 0))
+                            Buffer = System.Text.Encoding.UTF8.GetBytes(TabSFTP(idxMin, 0))
                             TabSFTP(idxMin, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next idxMin
                         SauvegardeCrypt.Add(New ParamConnexion(TabSFTP(0, 1), TabSFTP(1, 1), TabSFTP(2, 1), TabSFTP(3, 1), TabSFTP(4, 1)))
@@ -214,14 +213,14 @@ Public Class Crypto
             Dim hashMD5 As Byte() = Nothing
             Dim SauvegardeCrypt As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
-            Dim xmlSearializeRead As New StreamReader(FileXmlToDerypt, Encoding.UTF8)
-            SauvegardeCrypt = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
-            xmlSearializeRead.Close()
+            Using xmlSearializeRead As New StreamReader(FileXmlToDerypt, Encoding.UTF8)
+                SauvegardeCrypt = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
+            End Using
 
             Dim i As Integer
             For Each p As ParamConnexion In SauvegardeCrypt
                 Buffer = Convert.FromBase64String(p.Type)
-                SecretString = System.Text.ASCIIEncoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+                SecretString = System.Text.Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                 Select Case SecretString
                     Case "FTP"
                         TabFTP(0, 1) = p.Host
@@ -232,7 +231,7 @@ Public Class Crypto
                         idxMax = 4 : idxMin = 0
                         For i = idxMin To idxMax
                             Buffer = Convert.FromBase64String(TabFTP(i, 1))
-                            TabFTP(i, 0) = System.Text.ASCIIEncoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+                            TabFTP(i, 0) = System.Text.Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next
                     Case "SSL"
                         TabSSL(0, 1) = p.Host
@@ -243,7 +242,7 @@ Public Class Crypto
                         idxMax = 4 : idxMin = 0
                         For i = idxMin To idxMax
                             Buffer = Convert.FromBase64String(TabSSL(i, 1))
-                            TabSSL(i, 0) = System.Text.ASCIIEncoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+                            TabSSL(i, 0) = System.Text.Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next
                     Case "TLS"
                         TabTLS(0, 1) = p.Host
@@ -254,7 +253,7 @@ Public Class Crypto
                         idxMax = 4 : idxMin = 0
                         For i = idxMin To idxMax
                             Buffer = Convert.FromBase64String(TabTLS(i, 1))
-                            TabTLS(i, 0) = System.Text.ASCIIEncoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+                            TabTLS(i, 0) = System.Text.Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next
                     Case "SFTP"
                         TabSFTP(0, 1) = p.Host
@@ -265,7 +264,7 @@ Public Class Crypto
                         idxMax = 4 : idxMin = 0
                         For i = idxMin To idxMax
                             Buffer = Convert.FromBase64String(TabSFTP(i, 1))
-                            TabSFTP(i, 0) = System.Text.ASCIIEncoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
+                            TabSFTP(i, 0) = System.Text.Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
                         Next
                 End Select
             Next

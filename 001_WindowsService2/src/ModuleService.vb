@@ -88,15 +88,13 @@ Module ModuleService
             ' reads only the first entry.
             ListeParametres.Add(New Parametres(ParamCleRegistreDem, ParamVilleCli, ParamMois, ParamFirtsStart, ParamCodeCli, ParamIpDebut, ParamIpFin, ParamMailCli, ParamAutoScan, ParamCrypted, ParamVersionProg, ParamVersionMib, ParamAnonyme, ParamTypeFTP))
 
-            ' Any failure here is swallowed silently, so the caller gets no sign that the
-            ' preferences were not saved.
             Dim PrefStream As System.IO.FileStream = File.Create(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml")
 
             Dim serializer As New XmlSerializer(GetType(List(Of Parametres)))
             serializer.Serialize(PrefStream, ListeParametres)
             PrefStream.Close()
         Catch ex As Exception
-
+            EventLog1.WriteEntry("- Erreur x950 enregistrement des paramètres [" & ex.Message & "]" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss"))
         End Try
     End Sub
     'signaler les erreur doann le programme (tous simplement permettre d'en garder par écris) 
@@ -155,11 +153,11 @@ Module ModuleService
             Next
 
             ' File.Create truncates the existing list before serialising the new one.
-            Dim machinesStream As System.IO.FileStream = File.Create(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml")
+            Using machinesStream As System.IO.FileStream = File.Create(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml")
 
-            Dim serializer As New XmlSerializer(GetType(List(Of Machines)))
-            serializer.Serialize(machinesStream, ListeMachines)
-            machinesStream.Close()
+                Dim serializer As New XmlSerializer(GetType(List(Of Machines)))
+                serializer.Serialize(machinesStream, ListeMachines)
+            End Using
         Catch ex As Exception
             EventLog1.WriteEntry("- Erreur x951 enregistrement de la liste des machines [" & ex.Message & "]" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine & ex.Message)
         End Try
@@ -171,9 +169,9 @@ Module ModuleService
                 Dim i = 0
                 Dim ListeMachines As New List(Of Machines)
                 Dim Machinessss As XmlSerializer = New XmlSerializer(GetType(List(Of Machines)))
-                Dim accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml", System.Text.Encoding.UTF8)
-                ListeMachines = CType(Machinessss.Deserialize(accountsStream), List(Of Machines))
-                accountsStream.Close()
+                Using accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml", System.Text.Encoding.UTF8)
+                    ListeMachines = CType(Machinessss.Deserialize(accountsStream), List(Of Machines))
+                End Using
                 'dimensioner le tableau
                 ReDim TABLEAU_MACHINES(ListeMachines.Count - 1, 8)
 
@@ -277,9 +275,9 @@ Module ModuleService
             If File.Exists(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml") Then
                 Dim ListeParam As New List(Of Parametres)
                 Dim Param As XmlSerializer = New XmlSerializer(GetType(List(Of Parametres)))
-                Dim accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml", System.Text.Encoding.UTF8)
-                ListeParam = CType(Param.Deserialize(accountsStream), List(Of Parametres))
-                accountsStream.Close()
+                Using accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml", System.Text.Encoding.UTF8)
+                    ListeParam = CType(Param.Deserialize(accountsStream), List(Of Parametres))
+                End Using
 
                 ' Only the first Parametres entry is used; any further entries in the file are
                 ' ignored.
@@ -497,14 +495,14 @@ Module ModuleService
                             IStar += 1
                             If IStar > 1 Then
                                 ' Après avoir vérifié que l'on est au moins au deuxième tour dans le cycle, on vérifie cela:
-                                DeDuBoNK = NmrGun.LastWriteTime.Date
+                                DeDuBoNK = NmrGun.LastWriteTime
 
                                 If CheminComplet = True Then
-                                    ' Only the date part of LastWriteTime is compared, and the
-                                    ' test is a strict greater-than, so two files written on the
-                                    ' same day tie and the one enumerated first keeps the win. For
-                                    ' example, A written on day 3, B on day 5 at 09:00 and C on
-                                    ' day 5 at 18:00 gives B.
+                                    ' LastWriteTime is compared with its time of day, and the
+                                    ' test is a strict greater-than, so only files written at the
+                                    ' same instant tie and the one enumerated first keeps the win.
+                                    ' For example, A written on day 3, B on day 5 at 09:00 and C
+                                    ' on day 5 at 18:00 gives C.
                                     FiNaTempo = PathName & NmrGun.Name
                                 Else
                                     FiNaTempo = NmrGun.Name
@@ -536,7 +534,7 @@ Module ModuleService
                             End If
                             ' Ici, nous remplissons ces deux variables pour s'assurer de pouvoir faire la différence lorsque l'on passe la vérification ci-haut.
 
-                            DdbReMp = NmrGun.LastWriteTime.Date ' La première fois que le prog passera par là, il donnera comme date de modification, la date du premier fichier trouvé.
+                            DdbReMp = NmrGun.LastWriteTime ' La première fois que le prog passera par là, il donnera comme date de modification, la date du premier fichier trouvé.
                             If CheminComplet = True Then FiNaPath = PathName & NmrGun.Name Else FiNaPath = NmrGun.Name
 
                         Else

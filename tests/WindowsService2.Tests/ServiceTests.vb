@@ -43,12 +43,12 @@ Public Class ServiceTests
     End Sub
 
     ''' <summary>A plain connection file as the server's ID folder holds it, encrypted by the program with the client code.</summary>
-    Shared Sub EcrireID(Code As String)
+    Shared Sub EcrireID(Code As String, Optional MotDePasseSFTP As String = "GenevaTest1")
         Ecrire("ID/ID_CLI42.xml", New List(Of ParamConnexion) From {
             New ParamConnexion("127.0.0.1", "2121", "geneva", "GenevaTest1", "FTP"),
             New ParamConnexion("127.0.0.1", "9990", "geneva", "GenevaTest1", "SSL"),
             New ParamConnexion("127.0.0.1", "2121", "geneva", "GenevaTest1", "TLS"),
-            New ParamConnexion("127.0.0.1", "2222", "geneva", "GenevaTest1", "SFTP")})
+            New ParamConnexion("127.0.0.1", "2222", "geneva", MotDePasseSFTP, "SFTP")})
         Assert.Equal("OK", Crypto.Encrypt("ID_CLI42.xml", Code))
     End Sub
 
@@ -82,11 +82,28 @@ Public Class ServiceTests
     Sub S2_FichierIDDecrypteEtLigneChoisieParTypeFTP()
         EcrireParametres("127.0.0.2", "127.0.0.5", "SFTP")
         RecupListeParametres()
-        EcrireID("CLI42")
+        EcrireID("CLI42", "Mötdepässe")
         Assert.Equal("OK", RecupListeID())
         Assert.Equal("SFTP", MonType)
         Assert.Equal("2222", MonPort)
         Assert.Equal("127.0.0.1", MonHost)
+        Assert.Equal("Mötdepässe", MonPassWord)
+    End Sub
+
+    <Fact>
+    Sub Rapport_CrypteSansPerteNiAccents()
+        Dim Rapport = Path.Combine(Geneva, "CLI42.xml")
+        Dim Contenu = System.Text.Encoding.GetEncoding("iso-8859-1").GetBytes("<Localisation>Réception</Localisation>")
+        File.WriteAllBytes(Rapport, Contenu)
+        ' Without the temp folder the encrypted copy cannot be written: the report stays.
+        Assert.Equal("NG", Crypto.EncryptBlocTxT(Rapport, "CLI42"))
+        Assert.Equal(Contenu, File.ReadAllBytes(Rapport))
+        Directory.CreateDirectory(Path.Combine(Geneva, "temp"))
+        Assert.Equal("OK", Crypto.EncryptBlocTxT(Rapport, "CLI42"))
+        Assert.False(File.Exists(Rapport))
+        Dim Des As New System.Security.Cryptography.TripleDESCryptoServiceProvider With {.Key = Crypto.MD5Hash(vtfe005.DrawForm1.BitMap05(54)), .Mode = System.Security.Cryptography.CipherMode.ECB}
+        Dim Octets = Convert.FromBase64String(File.ReadAllText(Directory.GetFiles(Path.Combine(Geneva, "temp")).Single))
+        Assert.Equal(Contenu, Des.CreateDecryptor().TransformFinalBlock(Octets, 0, Octets.Length))
     End Sub
 
     <Fact>
@@ -142,7 +159,11 @@ Public Class ServiceTests
         Dim Service As New ServiceSousTest
         Service.Demarrer()
         File.Delete(Path.Combine(Geneva, "Machines", "ListeMachines.xml"))
-        File.Delete(Path.Combine(Geneva, "Param", "Parametres.xml"))
+        Directory.Delete(Path.Combine(Geneva, "Param"), True)
+        Service.Arreter()
+        ' The settings' folder is gone: the failed save is logged.
+        Assert.Contains("x950", Journal())
+        Directory.CreateDirectory(Path.Combine(Geneva, "Param"))
         Service.Arreter()
 
         Assert.Contains("MP C3004", File.ReadAllText(Path.Combine(Geneva, "Machines", "ListeMachines.xml")))
