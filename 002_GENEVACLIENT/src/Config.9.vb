@@ -68,7 +68,9 @@ Partial Public Class config
 
 
             'test ping de l'adresse IP concernée
-            If pingSender.Send(IpHote, 3000).Status = IPStatus.Success Then
+            Dim Reponse As IPStatus = pingSender.Send(IpHote, 3000).Status
+            pingSender.Dispose()
+            If Reponse = IPStatus.Success Then
 
                 Dim Verif As String = Nothing
 
@@ -212,9 +214,9 @@ Partial Public Class config
                                     Verif = id.Value.ToString
 
                                     ' The model is cut before the first ";", else before the first
-                                    ' "/", else before the first lowercase "v" when "version"
-                                    ' occurs. For example "LaserJet 400; FW 2.1" gives "LaserJet
-                                    ' 400", and "Model X version 3" gives "Model X".
+                                    ' "/", else before the word "version". For example "LaserJet
+                                    ' 400; FW 2.1" gives "LaserJet 400", and "Model X version 3"
+                                    ' gives "Model X".
                                     If Verif.Contains(";") Then
                                         Verif = Verif.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
                                         Exit For
@@ -224,7 +226,7 @@ Partial Public Class config
                                             Exit For
                                         Else
                                             If Verif.Contains("version") Then
-                                                Verif = Verif.Split("v"c).GetValue(0).ToString.TrimEnd(" ")
+                                                Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                                 Exit For
                                             End If
                                         End If
@@ -272,7 +274,7 @@ Partial Public Class config
                                                 Exit For
                                             Else
                                                 If Verif.Contains("version") Then
-                                                    Verif = Verif.Split("v"c).GetValue(0).ToString.TrimEnd(" ")
+                                                    Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                                     Exit For
                                                 End If
                                             End If
@@ -364,7 +366,7 @@ Partial Public Class config
                                         Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                     Else
                                         If Verif.Contains("version") Then
-                                            Verif = Verif.Split("v"c).GetValue(0).ToString.TrimEnd(" ")
+                                            Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                         End If
                                     End If
                                 End If
@@ -426,7 +428,7 @@ Partial Public Class config
                                             Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                         Else
                                             If Verif.Contains("version") Then
-                                                Verif = Verif.Split("v"c).GetValue(0).ToString.TrimEnd(" ")
+                                                Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                             End If
                                         End If
                                     End If
@@ -559,6 +561,9 @@ Partial Public Class config
 
     End Sub
     Private Sub ScanIPdebut_CHANGE(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.TextChanged
+        ' While an octet is being typed the address may be empty or incomplete: the range keeps
+        ' its last whole value.
+        If Not System.Text.RegularExpressions.Regex.IsMatch(If(ScanIPdebut.Value, ""), "^\d+\.\d+\.\d+\.\d+$") Then Exit Sub
         ChiffreDebutPlageScan = CType(ScanIPdebut.Value.Split("."c).GetValue(3), Integer)
         IpLocale = CType(ScanIPdebut.Value.Split("."c).GetValue(0) & "." & ScanIPdebut.Value.Split("."c).GetValue(1) & "." & ScanIPdebut.Value.Split("."c).GetValue(2) & ".", String)
     End Sub
@@ -584,6 +589,7 @@ Partial Public Class config
         ScanIPfin.SelectNextInputField()
     End Sub
     Private Sub ScanIPfin_CHANGE(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.TextChanged
+        If Not System.Text.RegularExpressions.Regex.IsMatch(If(ScanIPfin.Value, ""), "^\d+\.\d+\.\d+\.\d+$") Then Exit Sub
         ChiffreFinPlageScan = CType(ScanIPfin.Value.Split("."c).GetValue(3), Integer)
     End Sub
     Private Sub ScanIPfin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.Validated

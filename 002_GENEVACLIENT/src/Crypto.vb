@@ -29,16 +29,15 @@ Public Class Crypto
 
 
             Dim MyString As String
-            sInputFile = System.IO.File.ReadAllText(FileXmlToEncrypt)
-            byteIn = UTF8Encoding.ASCII.GetBytes(sInputFile)
+            byteIn = System.IO.File.ReadAllBytes(FileXmlToEncrypt)
             sEncryptFile = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
-            File.Delete(FileXmlToEncrypt)
             MyString = NomX
             Dim s_base As Integer = Nothing
             For i = 0 To MyString.Length - 1
                 s_base = s_base + Asc(MyString(i))
             Next
             System.IO.File.WriteAllText(CheminAppData & "\ZalbeTra\Geneva\temp\CryptedX" & MyString(0) & MyString(i - 1) & s_base & ".xml", sEncryptFile)
+            File.Delete(FileXmlToEncrypt)
 
             resultat = "OK"
         Catch ex As Exception
@@ -70,16 +69,16 @@ Public Class Crypto
             '--------cryptage
             For cpt = 0 To 4
 
-                byteIn = UTF8Encoding.ASCII.GetBytes(TabFTP(cpt, 0))
+                byteIn = UTF8Encoding.UTF8.GetBytes(TabFTP(cpt, 0))
                 TabFTP(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
 
-                byteIn = UTF8Encoding.ASCII.GetBytes(TabSSL(cpt, 0))
+                byteIn = UTF8Encoding.UTF8.GetBytes(TabSSL(cpt, 0))
                 TabSSL(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
 
-                byteIn = UTF8Encoding.ASCII.GetBytes(TabTLS(cpt, 0))
+                byteIn = UTF8Encoding.UTF8.GetBytes(TabTLS(cpt, 0))
                 TabTLS(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
 
-                byteIn = UTF8Encoding.ASCII.GetBytes(TabSFTP(cpt, 0))
+                byteIn = UTF8Encoding.UTF8.GetBytes(TabSFTP(cpt, 0))
                 TabSFTP(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
             Next
 
@@ -123,9 +122,9 @@ Public Class Crypto
 
             reader = New XmlSerializer(GetType(List(Of ParamConnexion)))
 
-            Dim file As New System.IO.StreamReader(CheminAppData & "\ZalbeTra\Geneva\ID\" & FileXmlToEncrypt, System.Text.Encoding.UTF8)
-            myPara = CType(reader.Deserialize(file), List(Of ParamConnexion))
-            file.Close()
+            Using file As New System.IO.StreamReader(CheminAppData & "\ZalbeTra\Geneva\ID\" & FileXmlToEncrypt, System.Text.Encoding.UTF8)
+                myPara = CType(reader.Deserialize(file), List(Of ParamConnexion))
+            End Using
 
             DES.Key = MD5Hash(CodeCli)
             DES.Mode = CipherMode.ECB
@@ -143,7 +142,7 @@ Public Class Crypto
                         TabFTP(4, 0) = value.Type
 
                         For cpt = 0 To 4
-                            byteIn = UTF8Encoding.ASCII.GetBytes(TabFTP(cpt, 0))
+                            byteIn = UTF8Encoding.UTF8.GetBytes(TabFTP(cpt, 0))
                             TabFTP(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
                         Next
                         myParaX.Add(New ParamConnexion(TabFTP(0, 1), TabFTP(1, 1), TabFTP(2, 1), TabFTP(3, 1), TabFTP(4, 1)))
@@ -155,7 +154,7 @@ Public Class Crypto
                         TabSSL(4, 0) = value.Type
 
                         For cpt = 0 To 4
-                            byteIn = UTF8Encoding.ASCII.GetBytes(TabSSL(cpt, 0))
+                            byteIn = UTF8Encoding.UTF8.GetBytes(TabSSL(cpt, 0))
                             TabSSL(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
                         Next
                         myParaX.Add(New ParamConnexion(TabSSL(0, 1), TabSSL(1, 1), TabSSL(2, 1), TabSSL(3, 1), TabSSL(4, 1)))
@@ -167,7 +166,7 @@ Public Class Crypto
                         TabTLS(4, 0) = value.Type
 
                         For cpt = 0 To 4
-                            byteIn = UTF8Encoding.ASCII.GetBytes(TabTLS(cpt, 0))
+                            byteIn = UTF8Encoding.UTF8.GetBytes(TabTLS(cpt, 0))
                             TabTLS(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
                         Next
                         myParaX.Add(New ParamConnexion(TabTLS(0, 1), TabTLS(1, 1), TabTLS(2, 1), TabTLS(3, 1), TabTLS(4, 1)))
@@ -179,7 +178,7 @@ Public Class Crypto
                         TabSFTP(4, 0) = value.Type
 
                         For cpt = 0 To 4
-                            byteIn = UTF8Encoding.ASCII.GetBytes(TabSFTP(cpt, 0))
+                            byteIn = UTF8Encoding.UTF8.GetBytes(TabSFTP(cpt, 0))
                             TabSFTP(cpt, 1) = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(byteIn, 0, byteIn.Length))
                         Next
                         myParaX.Add(New ParamConnexion(TabSFTP(0, 1), TabSFTP(1, 1), TabSFTP(2, 1), TabSFTP(3, 1), TabSFTP(4, 1)))
@@ -223,15 +222,15 @@ Public Class Crypto
 
             'lecture
             reader = New XmlSerializer(GetType(List(Of ParamConnexion)))
-            Dim file As New System.IO.StreamReader(FileXmlToDerypt, System.Text.Encoding.UTF8)
-            myPara = CType(reader.Deserialize(file), List(Of ParamConnexion))
-            file.Close()
+            Using file As New System.IO.StreamReader(FileXmlToDerypt, System.Text.Encoding.UTF8)
+                myPara = CType(reader.Deserialize(file), List(Of ParamConnexion))
+            End Using
 
             'decryptage
             For Each value In myPara
                 byteOut = Convert.FromBase64String(value.Type)
 
-                sOuputFile = UTF8Encoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                sOuputFile = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
                 Select Case sOuputFile
                     Case "FTP"
                         TabFTP(0, 1) = value.Host
@@ -242,7 +241,7 @@ Public Class Crypto
 
                         For cpt = 0 To 4
                             byteOut = Convert.FromBase64String(TabFTP(cpt, 1))
-                            TabFTP(cpt, 0) = UTF8Encoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                            TabFTP(cpt, 0) = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
                         Next
                     Case "SSL"
                         TabSSL(0, 1) = value.Host
@@ -253,7 +252,7 @@ Public Class Crypto
 
                         For cpt = 0 To 4
                             byteOut = Convert.FromBase64String(TabSSL(cpt, 1))
-                            TabSSL(cpt, 0) = UTF8Encoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                            TabSSL(cpt, 0) = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
                         Next
                     Case "TLS"
                         TabTLS(0, 1) = value.Host
@@ -264,7 +263,7 @@ Public Class Crypto
 
                         For cpt = 0 To 4
                             byteOut = Convert.FromBase64String(TabTLS(cpt, 1))
-                            TabTLS(cpt, 0) = UTF8Encoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                            TabTLS(cpt, 0) = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
                         Next
                     Case "SFTP"
                         TabSFTP(0, 1) = value.Host
@@ -275,7 +274,7 @@ Public Class Crypto
 
                         For cpt = 0 To 4
                             byteOut = Convert.FromBase64String(TabSFTP(cpt, 1))
-                            TabSFTP(cpt, 0) = UTF8Encoding.ASCII.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                            TabSFTP(cpt, 0) = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
                         Next
                 End Select
             Next

@@ -127,10 +127,9 @@ Public Function ChargParamAppli() As String
         If File.Exists(Application.CommonAppDataPath & "\Param\Parametres.xml") Then
             lstParam = New List(Of Parametres)
             Dim deserializer As New XmlSerializer(GetType(List(Of Parametres)))
-            Dim textReader As StreamReader
-            textReader = New StreamReader(Application.CommonAppDataPath & "\Param\Parametres.xml", System.Text.Encoding.UTF8)
-            lstParam = deserializer.Deserialize(textReader)
-            textReader.Close()
+            Using textReader As New StreamReader(Application.CommonAppDataPath & "\Param\Parametres.xml", System.Text.Encoding.UTF8)
+                lstParam = deserializer.Deserialize(textReader)
+            End Using
             For Each Param As Parametres In lstParam
 
                 ParamVilleCli = Param.VilleCli
@@ -181,22 +180,21 @@ Public Function ChargParamProxy() As String
             Dim lstParamProxy As List(Of ParamProxy)
             lstParamProxy = New List(Of ParamProxy)
             Dim deserializer As New XmlSerializer(GetType(List(Of ParamProxy)))
-            Dim textReader As StreamReader
-            textReader = New StreamReader(Application.CommonAppDataPath & "\Proxy\ParamProxy.xml", System.Text.Encoding.UTF8)
-            lstParamProxy = deserializer.Deserialize(textReader)
-            textReader.Close()
+            Using textReader As New StreamReader(Application.CommonAppDataPath & "\Proxy\ParamProxy.xml", System.Text.Encoding.UTF8)
+                lstParamProxy = deserializer.Deserialize(textReader)
+            End Using
             For Each Param As ParamProxy In lstParamProxy
                 FromBase64String = Convert.FromBase64String(Param.HostProxy)
-                ParamProxyAdr = Encoding.ASCII.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
+                ParamProxyAdr = Encoding.UTF8.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
                 FromBase64String = Convert.FromBase64String(Param.LoginProxy)
-                ParamProxyId = Encoding.ASCII.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
+                ParamProxyId = Encoding.UTF8.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
                 FromBase64String = Convert.FromBase64String(Param.PasswordProxy)
-                ParamProxyMdp = Encoding.ASCII.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
+                ParamProxyMdp = Encoding.UTF8.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
                 FromBase64String = Convert.FromBase64String(Param.PortProxy)
-                strPort = Encoding.ASCII.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
+                strPort = Encoding.UTF8.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
                 If Not IsNothing(strPort) Then
                     ParamProxyPort = strPort
                 Else
@@ -204,7 +202,7 @@ Public Function ChargParamProxy() As String
                 End If
 
                 FromBase64String = Convert.FromBase64String(Param.TypeProxy)
-                ParamProxyType = Encoding.ASCII.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
+                ParamProxyType = Encoding.UTF8.GetString(Crypto.DES.CreateDecryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
             Next
         End If
@@ -311,7 +309,7 @@ Public Function SearchFileName(ByVal PathName As String, ByVal CheminComplet As 
                 If fil.Name.Contains(".xml") Then
                     cpt += 1
                     If cpt > 1 Then
-                        DateCreationElemLu = fil.LastWriteTime.Date
+                        DateCreationElemLu = fil.LastWriteTime
 
                         If CheminComplet Then
                             FilenameOne = PathName & fil.Name
@@ -336,7 +334,7 @@ Public Function SearchFileName(ByVal PathName As String, ByVal CheminComplet As 
                         End If
                     End If
 
-                    DateCreationFileOne = fil.LastWriteTime.Date
+                    DateCreationFileOne = fil.LastWriteTime
                     If CheminComplet Then
                         FilenameTwo = PathName & fil.Name
                     Else
@@ -541,6 +539,7 @@ Public Sub EnregistrerListeParametres()
         serializer.Serialize(ds, lstParam)
         ds.Close()
     Catch ex As Exception
+        erreur("- Erreur x0011146 enregistrement paramètres appli [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
     End Try
 End Sub
 Public Sub EnregistrerProxy()
@@ -556,22 +555,22 @@ Public Sub EnregistrerProxy()
         Crypto.DES.Key = Crypto.MD5Hash(vtfe005.DrawForm1.BitMap05(54))
         Crypto.DES.Mode = CipherMode.ECB
 
-        FromBase64String = Encoding.ASCII.GetBytes(ParamProxyAdr)
+        FromBase64String = Encoding.UTF8.GetBytes(ParamProxyAdr)
         HostProxyCrypt = Convert.ToBase64String(Crypto.DES.CreateEncryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
-        FromBase64String = Encoding.ASCII.GetBytes(ParamProxyPort)
+        FromBase64String = Encoding.UTF8.GetBytes(ParamProxyPort)
         PortProxyCrypt = Convert.ToBase64String(Crypto.DES.CreateEncryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
-        FromBase64String = Encoding.ASCII.GetBytes(ParamProxyId)
+        FromBase64String = Encoding.UTF8.GetBytes(ParamProxyId)
         LoginProxyCrypt = Convert.ToBase64String(Crypto.DES.CreateEncryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
-        FromBase64String = Encoding.ASCII.GetBytes(ParamProxyMdp)
+        FromBase64String = Encoding.UTF8.GetBytes(ParamProxyMdp)
         PasswordProxyCrypt = Convert.ToBase64String(Crypto.DES.CreateEncryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
         If IsNothing(ParamProxyType) Then
             ParamProxyType = "HTTP"
         End If
-        FromBase64String = Encoding.ASCII.GetBytes(ParamProxyType)
+        FromBase64String = Encoding.UTF8.GetBytes(ParamProxyType)
         TypeProxyCrypt = Convert.ToBase64String(Crypto.DES.CreateEncryptor().TransformFinalBlock(FromBase64String, 0, FromBase64String.Length))
 
         Dim lstProxy As New List(Of ParamProxy)

@@ -154,7 +154,8 @@ Partial Public Class config
             End If
             ' Sauvegarde des params généraux
             EnregistrerListeParametres()
-        Catch
+        Catch ex As Exception
+            erreur("- Erreur x0022 activation du proxy [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
         End Try
     End Sub
 
@@ -223,14 +224,14 @@ Partial Public Class config
                     Dim MaLigne As Integer
                     If Not IsNothing(reader) Then
 
-                        ' The tree is emptied before deserializing. If the file then fails to
-                        ' parse, the catch block empties it again and deletes the saved list, so a
-                        ' failed import leaves no machines on screen or on disk.
-                        TableauImp.ClearAndDisposeAllNodes()             ' Vider tableau
+                        ' The tree is emptied only once the file has been read. If it fails to
+                        ' parse, the machines on screen and on disk are kept.
                         ' DTDs are rejected and no resolver is given, so the file cannot pull in
                         ' external documents while it is read.
-                        ListeMachines = CType(XMLDeserialMachine.Deserialize(XmlReader.Create(reader, New XmlReaderSettings() With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing})), List(Of Machines))
-                        reader.Close()  ' Fermeture du fichier
+                        Using reader
+                            ListeMachines = CType(XMLDeserialMachine.Deserialize(XmlReader.Create(reader, New XmlReaderSettings() With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing})), List(Of Machines))
+                        End Using  ' Fermeture du fichier
+                        TableauImp.ClearAndDisposeAllNodes()             ' Vider tableau
                         For Each machinesX In ListeMachines
                             ' Add returns the new row index, which is used to attach the
                             ' right-click menu to that row.
@@ -251,11 +252,6 @@ Partial Public Class config
             Exit Sub
 
         Catch ex As Exception
-            TableauImp.ClearAndDisposeAllNodes()             ' Vider tableau
-            If File.Exists(Application.CommonAppDataPath & "\Machines\" & "ListeMachines.xml") Then
-                File.Delete(Application.CommonAppDataPath & "\Machines\" & "ListeMachines.xml")
-            End If
-
             AfficheErreur = "Import des machines: NG"
             Me.Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
             erreur("- Erreur x90555N import du fichier machine [" & ex.Message & "]" & " " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)

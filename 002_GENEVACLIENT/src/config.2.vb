@@ -10,6 +10,8 @@ Imports vtfe005
 Partial Public Class config
     Inherits MetroAppForm
 
+    Private tc As Threading.Timer
+
     ''' <summary>
     ''' Startup for the tray form: fills the controls from the saved settings, reloads the device
     ''' list, sets the scan range, checks the customer ID file and starts the timers. Any exception
@@ -109,8 +111,9 @@ Partial Public Class config
                         reader.Close()
                         RestaureMachines()
                     Else
-                        L = CType(x.Deserialize(reader), List(Of Machines))
-                        reader.Close()
+                        Using reader
+                            L = CType(x.Deserialize(reader), List(Of Machines))
+                        End Using
                         For Each item In L
                             indexNode = TableauImp.Nodes.Add(StructureTableauImp(item.Ip, item.Mac, item.modele, item.Localisation, item.communaute,
                                                                                  item.Methode, item.DernierContact, item.SnmpType, item.Marque))
@@ -198,28 +201,27 @@ Partial Public Class config
                     If Crypto.Decrypt(IdClient, ParamCodeCli) = "OK" Then
                         ChargParamConnexion()
                     Else 'Si l'ID client est corrompus, on le récré avec l'id renseigné dans la BDD (ID en dur), sinon on bloque le prog
+                        ' This is logged on every failed first decryption, including when the
+                        ' rebuild then succeeds.
+                        erreur("- Erreur x000B demarrage du programme [Décryptage du fichier ID] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                         If DrawForm1.BitMap01(54) = "OK" Then
                             IdClient = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\ID\", True)
                             Crypto.Encrypt(IdClient.Split("\").Last, ParamCodeCli)
                             If Crypto.Decrypt(IdClient, ParamCodeCli) = "OK" Then
                                 ChargParamConnexion()
                             Else
-                                ' Close does not leave this method; the statements after it in
-                                ' Load still run.
+                                ' Close does not leave this method, so Load ends here.
                                 Notification1.Dispose()
                                 Me.Close()
                                 mdp.Close()
+                                Exit Sub
                             End If
                         Else
                             Notification1.Dispose()
                             Me.Close()
                             mdp.Close()
+                            Exit Sub
                         End If
-
-
-                        ' This is logged on every failed first decryption, including when the
-                        ' rebuild then succeeds.
-                        erreur("- Erreur x000B demarrage du programme [Décryptage du fichier ID] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                     End If
                     'Désactivation du contrôle si pas de données MAC
                     If TableauImp.Nodes.Count > 0 Then
@@ -266,8 +268,9 @@ Partial Public Class config
                 AddHandler AutoScanCkeck.CheckedChanged, AddressOf AutoScanCkeck_CheckedChanged
                 AddHandler SwitchBtnProxy.ValueChanged, AddressOf SwitchBtnProxy_ValueChanged
                 ' The first tick comes after 60 s, then every 3 500 000 ms (about 58 min). The
-                ' callback runs on a thread-pool thread, not the UI thread.
-                Dim tc As New Threading.Timer(AddressOf TimerCheck, Nothing, 60000, 3500000)
+                ' callback runs on a thread-pool thread, not the UI thread. The form keeps the
+                ' timer, so the garbage collector does not stop it.
+                tc = New Threading.Timer(AddressOf TimerCheck, Nothing, 60000, 3500000)
             Else
                 erreur("- Erreur x000 demarrage du programme [chargementParamAppli] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
             End If
@@ -321,9 +324,8 @@ Partial Public Class config
             ' Nothing is downloaded when no ID file is present.
             If System.IO.File.Exists(IdClient) Then
                 If MonType = "SFTP" Then
-                    Dim MonSFTP As New Sftp()
+                    Dim MonSFTP As Sftp = MaConnectionSFTP.Connection
                     Using MonSFTP
-                        MonSFTP = MaConnectionSFTP.Connection
                         If Not (MonSFTP.State = Dart.Ssh.ConnectionState.Ready) Then
                             erreur("- Erreur x006777 impossible de se connecter au serveur SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                             Exit Sub
@@ -339,7 +341,7 @@ Partial Public Class config
                                     ' ends the search; for code "A12" that is ConfigMac_A12.xml.
                                     ' Otherwise the last .xml name containing ConfigMacStd is
                                     ' kept.
-                                    If entry.FileName = "ConfigMac_" & CodeCli.Text & ".xml" Then
+                                    If entry.FileName = "ConfigMac_" & ParamCodeCli & ".xml" Then
                                         FichierMarque = entry.FileName
                                         Exit For
                                     ElseIf entry.FileName.Contains("ConfigMacStd") Then
@@ -388,9 +390,8 @@ Partial Public Class config
                         MonSFTP.Close()
                     End Using
                 Else
-                    Dim MonFTP As New Ftp
+                    Dim MonFTP As Ftp = MaConnectionFTP.Connexion
                     Using MonFTP
-                        MonFTP = MaConnectionFTP.Connexion
                         If MonFTP.Connected = False Then
                             erreur("- Erreur x0067771 impossible de se connecter au serveur FTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                             Exit Sub
@@ -400,7 +401,7 @@ Partial Public Class config
                             If item.Name.Contains(".xml") Then
                                 ' The same choice as in the SFTP branch: an exact customer file
                                 ' stops the loop, otherwise the last ConfigMacStd name is kept.
-                                If item.Name = "ConfigMac_" & CodeCli.Text & ".xml" Then
+                                If item.Name = "ConfigMac_" & ParamCodeCli & ".xml" Then
                                     FichierMarque = item.Name
                                     Exit For
                                 ElseIf item.Name.Contains("ConfigMacStd") Then

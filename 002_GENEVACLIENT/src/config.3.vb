@@ -101,9 +101,8 @@ Partial Public Class config
                 End If
                         
                 If MonType = "SFTP" = True Then
-                    mySftp = New Sftp
+                    mySftp = MaConnectionSFTP.Connection
                     Using mySftp
-                        mySftp = MaConnectionSFTP.Connection
                         ' Uploads only when State equals 3; any other state skips both files and
                         ' logs x0141.
                         If mySftp.State = 3 Then
@@ -124,9 +123,8 @@ Partial Public Class config
                         End If
                     End Using
                 Else
-                    MonFtp = New Ftp
+                    MonFtp = MaConnectionFTP.Connexion
                     Using MonFtp
-                        MonFtp = MaConnectionFTP.Connexion
                         If MonFtp.Connected Then
                             If logFileIsPresent = True Then
                                 MonFtp.Upload("/LOG/LogFile" & DateTime.Now.AddMonths(-1).ToString("M-yyyy") & "_" & CodeCli.Text & ".txt", CheminAppData & "\ZalbeTra\Geneva\log\LogFile" & DateTime.Now.AddMonths(-1).ToString("M-yyyy") & ".txt")
@@ -276,9 +274,8 @@ Partial Public Class config
             Dim MonFtp As Ftp
             Dim mySftp As Sftp
             If MonType = "SFTP" Then
-                mySftp = New Sftp
+                mySftp = MaConnectionSFTP.Connection
                 Using mySftp
-                    mySftp = MaConnectionSFTP.Connection
                     If mySftp.State = 3 Then
                         mySftp.Put(CheminAppData & "\ZalbeTra\Geneva\MARQUES\" & NomFichierMac, "MARQUES/" & NomFichierMac)
                                
@@ -289,9 +286,8 @@ Partial Public Class config
                     End If
                 End Using
             Else
-                MonFtp = New Ftp
+                MonFtp = MaConnectionFTP.Connexion
                 Using MonFtp
-                    MonFtp = MaConnectionFTP.Connexion
                     If MonFtp.Connected Then
                         MonFtp.Upload("/MARQUES/" & NomFichierMac, CheminAppData & "\ZalbeTra\Geneva\MARQUES\" & NomFichierMac)
                         ' fermer la connexion
@@ -377,7 +373,7 @@ Partial Public Class config
                                 ftpTest.AuthTLS()
                             End If
 
-                            If LoginServ.Text <> vbNullString Or LoginServ.Text <> "NULL" And MdpServ.Text <> vbNullString Or MdpServ.Text <> "NULL" Then
+                            If LoginServ.Text <> vbNullString And LoginServ.Text <> "NULL" And MdpServ.Text <> vbNullString And MdpServ.Text <> "NULL" Then
                                 ftpTest.Login(LoginServ.Text, MdpServ.Text)
                             Else
                                 ftpTest.LoginAnonymous()

@@ -241,6 +241,7 @@ Partial Public Class config
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Me.Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Me.Invoke(New DelegateCursor(AddressOf InvokeCursor))
+                                            ftpClient.Close()
                                             Exit Sub
                                         End If
                                     End If
@@ -254,6 +255,7 @@ Partial Public Class config
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Me.Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Me.Invoke(New DelegateCursor(AddressOf InvokeCursor))
+                                            ftpClient.Close()
                                             Exit Sub
                                         End If
                                     End If
@@ -263,6 +265,7 @@ Partial Public Class config
                                     If methodman = "manuel" Then
                                         Me.Invoke(New DelegateCursor(AddressOf InvokeCursor))
                                     End If
+                                    ftpClient.Close()
                                     Exit Sub
                                 End If
                             End If

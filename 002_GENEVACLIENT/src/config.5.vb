@@ -52,13 +52,13 @@ Partial Public Class config
                     If Not SSHConnect.State = ConnectionState.Open Then
                         erreurDL = True
                         execution = False
-                        SSHConnect.Close()
                         If message = "manuel" Then
                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
                         End If
                         erreur(("- Erreur x006 impossible de se connecter au serveur SFTP [" & SSHConnect.State.ToString & "]" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                        SSHConnect.Close()
                         Exit Sub
                     End If
                 Catch
@@ -181,6 +181,7 @@ Partial Public Class config
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
+                                            SSHConnect.Close()
                                             Exit Sub
                                         End If
                                     End If
@@ -195,6 +196,7 @@ Partial Public Class config
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
+                                            SSHConnect.Close()
                                             Exit Sub
                                         End If
                                     End If
@@ -204,6 +206,7 @@ Partial Public Class config
                                     If message = "manuel" Then
                                         Invoke(New DelegateCursor(AddressOf InvokeCursor))
                                     End If
+                                    SSHConnect.Close()
                                     Exit Sub
                                 End If
                             End If

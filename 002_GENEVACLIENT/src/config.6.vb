@@ -37,7 +37,8 @@ Partial Public Class config
                 Dim Ping As New System.Net.NetworkInformation.Ping
                 Dim Chaine As String = Nothing
 
-                ' Without the model database file no report is built, saved or sent.
+                ' Without the model database file no report is built, saved or sent, and a
+                ' manual run ends here.
                 If System.IO.File.Exists(NomFichierXml) Then
                     Dim reader As New XmlDocument()
                     reader.Load(NomFichierXml)
@@ -135,7 +136,9 @@ Partial Public Class config
 
                         ' 5 s ping timeout per device. A silent device is skipped, with a message
                         ' only in a manual run.
-                        If Envoyer.Send(Chaine, 5000).Status = System.Net.NetworkInformation.IPStatus.Success Then ' Permet de vérifier que l'hote de destination repond
+                        Dim Reponse As System.Net.NetworkInformation.IPStatus = Envoyer.Send(Chaine, 5000).Status
+                        Envoyer.Dispose()
+                        If Reponse = System.Net.NetworkInformation.IPStatus.Success Then ' Permet de vérifier que l'hote de destination repond
 
                             ' The last-contact cell is updated on the UI thread for every
                             ' responding host, before the MAC check.
@@ -464,7 +467,13 @@ Partial Public Class config
                         tCrypt.Start(LanceParLaVue)
                     End If
 
+                Else
+                    execution = False
+                    If LanceParLaVue = "manuel" Then Invoke(New DelegateCursor(AddressOf InvokeCursor))
                 End If
+            Else
+                execution = False
+                If LanceParLaVue = "manuel" Then Invoke(New DelegateCursor(AddressOf InvokeCursor))
             End If
             If GetInputState() <> 0 Then
                 Application.DoEvents()
@@ -511,9 +520,11 @@ Partial Public Class config
                     }
                 verifThread.Start(LanceParLaVue)
             Else
+                execution = False
                 If LanceParLaVue = "manuel" Then
                     AfficheErreur = "2/3 - Création du fichier (crypté): NG"
                     Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
+                    Invoke(New DelegateCursor(AddressOf InvokeCursor))
                 End If
             End If
         Catch ex As System.Exception
@@ -553,15 +564,16 @@ Partial Public Class config
                     'Inforrmation fichier
                     Dim myFile As FileInfo
                     myFile = New FileInfo(NomFichier)
+                    Dim Envoye As Boolean = False
 
                     If MonType = "SFTP" Then
 
-                        Dim OpenConnexion As New Dart.Ssh.Sftp
+                        Dim OpenConnexion As Dart.Ssh.Sftp = MaConnectionSFTP.Connection
                         Using OpenConnexion
-                            OpenConnexion = MaConnectionSFTP.Connection
 
                             If OpenConnexion.State = Dart.Ssh.ConnectionState.Running Then
                                 OpenConnexion.Put(NomFichier, "MACHINES/" & myFile.Name)
+                                Envoye = True
                                 OpenConnexion.Close()
                             Else
 
@@ -572,13 +584,12 @@ Partial Public Class config
 
                     Else
 
-                        Dim client As New Limilabs.FTP.Client.Ftp
+                        Dim client As Limilabs.FTP.Client.Ftp = MaConnectionFTP.Connexion
                         Using client
-
-                            client = MaConnectionFTP.Connexion
 
                             If client.Connected Then
                                 client.Upload("/MACHINES/" + myFile.Name, NomFichier)
+                                Envoye = True
                                 client.Close()
                             Else
 
@@ -590,13 +601,12 @@ Partial Public Class config
 
                     End If
 
-                    ' The local file is deleted after either branch, including when the connection
-                    ' was not running and only an error was logged. That report is therefore not
-                    ' kept for a later attempt.
-                    System.IO.File.Delete(NomFichier)
+                    ' The local file is deleted once sent. When the connection was not running,
+                    ' only an error was logged and the report is kept for a later attempt.
+                    If Envoye Then System.IO.File.Delete(NomFichier)
 
                     If LanceParLaVue = "manuel" Then
-                        AfficheErreur = "3/3 - Envoi du fichier: OK "
+                        AfficheErreur = "3/3 - Envoi du fichier: " & If(Envoye, "OK ", "NG ")
                         Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
                         Invoke(New DelegateCursor(AddressOf InvokeCursor))
                     End If

@@ -153,15 +153,14 @@ Partial Public Class config
                                         For Each kvp As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
                                             Modele = kvp.Value.ToString
                                             ' Only the first separator found is used, in this
-                                            ' order. The "version" case cuts at the first
-                                            ' lowercase "v" anywhere in the text, so "KX-100
-                                            ' version 3" gives "KX-100".
+                                            ' order. The "version" case cuts before that word, so
+                                            ' "KX-100 version 3" gives "KX-100".
                                             If Modele.Contains(";") Then
                                                 Modele = Modele.Split(CChar(";")).GetValue(0).ToString.TrimEnd(CChar(" "))
                                             ElseIf Modele.Contains("/") Then
                                                 Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
                                             ElseIf Modele.Contains("version") Then
-                                                Modele = Modele.Split(CChar("v")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
                                             End If
                                             nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                             nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -237,7 +236,7 @@ Partial Public Class config
                                             ElseIf Modele.Contains("/") Then
                                                 Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
                                             ElseIf Modele.Contains("version") Then
-                                                Modele = Modele.Split(CChar("v")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
                                             End If
                                             nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                             nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -289,7 +288,7 @@ Partial Public Class config
                                                 ElseIf Modele.Contains("/") Then
                                                     Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
                                                 ElseIf Modele.Contains("version") Then
-                                                    Modele = Modele.Split(CChar("v")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                    Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
                                                 End If
                                                 nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                                 nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -501,7 +500,7 @@ Partial Public Class config
                     ANode.Cells.GetByColumnName("Modele").Text = ModelX
                     ANode.Cells.GetByColumnName("Communaute").Text = CommunauteX
                     ANode.Cells.GetByColumnName("SnmpTypeUse").Text = SnmpTypeX
-                    ANode.Cells.GetByColumnName("MarqueUse").Text = "Null"
+                    ANode.Cells.GetByColumnName("MarqueUse").Text = MarqueX
                     Exit For
                 End If
             Next

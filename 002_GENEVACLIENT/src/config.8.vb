@@ -10,8 +10,8 @@ Partial Public Class config
 
     ''' <summary>
     ''' Handles one host address, given by its last octet, and is called once per octet. The UI is
-    ''' only touched through Me.Invoke. Any exception is reported and restores the cursor, but
-    ''' detection is re-enabled only on the normal path at the end.
+    ''' only touched through Me.Invoke. Any exception is logged, reported and restores the cursor;
+    ''' for the last octet, detection is then re-enabled and the list saved as on the normal path.
     ''' </summary>
     Private Sub ThreadScanIpManuel(ByVal DernierOctetIP As Object)
 
@@ -41,7 +41,9 @@ Partial Public Class config
 
             '------- tests sur les drivers disponible ou non -------------------
 
-            If pingSender.Send(Ip, 300).Status = IPStatus.Success Then
+            Dim Reponse As IPStatus = pingSender.Send(Ip, 300).Status
+            pingSender.Dispose()
+            If Reponse = IPStatus.Success Then
 
                 Dim CheminFichierMarques As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\", True)
 
@@ -181,8 +183,8 @@ Partial Public Class config
                                     ' The model is cut at the first separator found, checked in
                                     ' order ';', '/', "version". For example "Laser 500; PS" gives
                                     ' "Laser 500", and "Laser 500/PCL" gives "Laser 500". With
-                                    ' "version", the cut is at the first lowercase 'v' anywhere in
-                                    ' the text, so "Laser 500 version 2" gives "Laser 500".
+                                    ' "version", the cut is before that word, so "Laser 500
+                                    ' version 2" gives "Laser 500".
                                     If Msg.Contains(";") Then
 
                                         Msg = Msg.Split(";").GetValue(0).ToString.TrimEnd(" ")
@@ -193,7 +195,7 @@ Partial Public Class config
 
                                     ElseIf Msg.Contains("version") Then
 
-                                        Msg = Msg.Split("v").GetValue(0).ToString.TrimEnd(" ")
+                                        Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                     Else
 
@@ -245,7 +247,7 @@ Partial Public Class config
 
                                         ElseIf Msg.Contains("version") Then
 
-                                            Msg = Msg.Split("v").GetValue(0).ToString.TrimEnd(" ")
+                                            Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                         Else
 
@@ -317,11 +319,16 @@ Partial Public Class config
 
         Catch ex As Exception
 
-            ' The exception detail is not kept. Only this fixed text is shown.
+            ' The exception detail goes to the log. Only this fixed text is shown.
             AfficheErreur = "Actualisation de la liste des machines: NG"
 
             Me.Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
             Me.Invoke(New DelegateCursor(AddressOf InvokeCursor))
+            erreur("- Erreur x024bis actualisation de la liste des machines [" & ex.Message & "] " & Date.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
+            If DernierOctetIP = ChiffreFinPlageScan Then
+                Me.Invoke(New DelegateEnabledDetection(AddressOf InvokeEnabledDetection))
+                EnregistrerListeMachines()
+            End If
 
         End Try
 
@@ -363,7 +370,9 @@ Partial Public Class config
 
             '------- tests sur les drivers disponible ou non -------------------
 
-            If pingSender.Send(Ip, 300).Status = IPStatus.Success Then
+            Dim Reponse As IPStatus = pingSender.Send(Ip, 300).Status
+            pingSender.Dispose()
+            If Reponse = IPStatus.Success Then
 
                 Dim CheminFichierMarques As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\", True)
 
@@ -452,10 +461,10 @@ Partial Public Class config
                             RequeteO(0) = CommunauteEcriture
 
                             Dim snmp As New SimpleSnmp(host, CommunauteLecture)
-                            ' Returning here also skips the end-of-range save when this is the
-                            ' last octet.
+                            ' Returning here, the last octet still saves the list first.
                             If Not snmp.Valid Then
                                 erreur("- Erreur x025 Invalid hostname/community " & Date.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
+                                If DernierOctet = ChiffreFinPlageScan Then EnregistrerListeMachines()
                                 Exit Sub
                             End If
 
@@ -488,7 +497,7 @@ Partial Public Class config
 
                                     ElseIf Msg.Contains("version") Then
 
-                                        Msg = Msg.Split("v").GetValue(0).ToString.TrimEnd(" ")
+                                        Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                     Else
 
@@ -537,7 +546,7 @@ Partial Public Class config
 
                                         ElseIf Msg.Contains("version") Then
 
-                                            Msg = Msg.Split("v").GetValue(0).ToString.TrimEnd(" ")
+                                            Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                         Else
 

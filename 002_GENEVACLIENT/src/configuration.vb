@@ -123,9 +123,8 @@ Partial Public Class config
                 Me.Invoke(New DelegateStopTimer2(AddressOf InvokeStopTimer2))
                 'Envoyer le fichier par FTP
                 If MonType = "SFTP" Then
-                    Dim conn As New Sftp
+                    Dim conn As Sftp = MaConnectionSFTP.Connection
                     Using conn
-                        conn = MaConnectionSFTP.Connection
                         If conn.State = ConnectionState.Connected Then
                             conn.Put(CheminAppData & "\ZalbeTra\Geneva\MibGet\" & NomFichierList_MIB, "MIB_INCONNUS/" & NomFichierList_MIB, CopyMode.Overwrite)
                             conn.Close()
@@ -137,9 +136,8 @@ Partial Public Class config
                         End If
                     End Using
                 Else
-                    Dim conn As New Ftp
+                    Dim conn As Ftp = MaConnectionFTP.Connexion
                     Using conn
-                        conn = MaConnectionFTP.Connexion
                         If conn.Connected Then
                             conn.Upload("/MIB_INCONNUS/" & NomFichierList_MIB, CheminAppData & "\ZalbeTra\Geneva\MibGet\" & NomFichierList_MIB)
                             conn.Close()
@@ -176,9 +174,14 @@ Partial Public Class config
     End Sub
     ''' <summary>
     ''' Applies customer, device and option settings from an XML file. A value of "Null" in any
-    ''' attribute means the setting was not supplied.
+    ''' attribute means the setting was not supplied. Started on a worker thread, it runs on the
+    ''' UI thread, since it changes the window's controls.
     ''' </summary>
     Private Sub ThreadModifNomCliDistance(ByVal file As String)
+        If InvokeRequired Then
+            Invoke(New Action(Of String)(AddressOf ThreadModifNomCliDistance), file)
+            Exit Sub
+        End If
         Dim xCodeCli, xVilleCli, xmailCli, xParmCrypted, xParamScan, xParamAnonyme, xIpAdressemachine, xlocalisationMachine, xmodelemachine As String
         Try
             xCodeCli = "Null"
@@ -194,7 +197,7 @@ Partial Public Class config
 
             For Each myfile As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp3", SearchOption.SearchTopLevelOnly, "*.xml")
                 If fileInfo.Length = 0 Then
-                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
+                    My.Computer.FileSystem.DeleteFile(file, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
             Next
@@ -362,7 +365,7 @@ Partial Public Class config
 
             For Each myfile As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp2", SearchOption.SearchTopLevelOnly, "*.xml")
                 If fileInfo.Length = 0 Then
-                    My.Computer.FileSystem.DeleteFile(myfile, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
+                    My.Computer.FileSystem.DeleteFile(fileToRecupMib, Microsoft.VisualBasic.FileIO.UIOption.OnlyErrorDialogs, Microsoft.VisualBasic.FileIO.RecycleOption.DeletePermanently, FileIO.UICancelOption.DoNothing)
                     Exit Sub
                 End If
             Next
@@ -475,9 +478,8 @@ Partial Public Class config
                 Me.Invoke(New DelegateStopTimer2(AddressOf InvokeStopTimer2))
                 'Envoyer le fichier par FTP
                 If MonType = "SFTP" Then
-                    Dim conn As New Sftp
+                    Dim conn As Sftp = MaConnectionSFTP.Connection
                     Using conn
-                        conn = MaConnectionSFTP.Connection
                         If conn.State = ConnectionState.Connected Then
                             conn.Put(CheminAppData & "\ZalbeTra\Geneva\MibGet\" & Nomfichier, "MIB_RECUP_MANUEL/" & Nomfichier, CopyMode.Overwrite)
                             conn.Close()
@@ -486,9 +488,8 @@ Partial Public Class config
                         End If
                     End Using
                 Else
-                    Dim conn As New Ftp
+                    Dim conn As Ftp = MaConnectionFTP.Connexion
                     Using conn
-                        conn = MaConnectionFTP.Connexion
                         If conn.Connected Then
                             conn.Upload("/MIB_RECUP_MANUEL/" & Nomfichier, CheminAppData & "\ZalbeTra\Geneva\MibGet\" & Nomfichier)
                             conn.Close()
@@ -577,8 +578,8 @@ Partial Public Class config
             writer.Serialize(file2, xMachines)
             file2.Close()
             ExecEnCours = False
-            ' Invoke is used because this method is also called from the worker that applies
-            ' remote settings.
+            ' Invoke is used because this method is also called from the scan and report
+            ' threads.
             Invoke(New DelegateActiveBoutonTest(AddressOf InvokeActiveBoutonTest))
         Catch ex As Exception
             ExecEnCours = False

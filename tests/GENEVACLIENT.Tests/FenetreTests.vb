@@ -254,10 +254,11 @@ Public Class FenetreTests
             Repondre(C, Sub() F.ImportMachine.PerformClick(), DialogResult.Yes, Fichier)
             Assert.Equal("127.0.0.5", C.Sur(Function() F.TableauImp.Nodes.Cast(Of DevComponents.AdvTree.Node).Single.Text))
             Assert.Equal("127.0.0.5", Client.Lire(Of Machines)(Liste).Single.Ip)
-            ' A broken file empties both.
+            ' A broken file changes neither.
             Repondre(C, Sub() F.ImportMachine.PerformClick(), DialogResult.Yes, Abime)
-            Assert.Equal(0, C.Sur(Function() F.TableauImp.Nodes.Count))
-            Assert.False(File.Exists(Liste))
+            Assert.EndsWith("Import des machines: NG", C.Sur(Function() F.AffichLogTest.Text).TrimEnd)
+            Assert.Equal("127.0.0.5", C.Sur(Function() F.TableauImp.Nodes.Cast(Of DevComponents.AdvTree.Node).Single.Text))
+            Assert.Equal("127.0.0.5", Client.Lire(Of Machines)(Liste).Single.Ip)
         End Using
     End Sub
 

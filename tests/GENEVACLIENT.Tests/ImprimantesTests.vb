@@ -92,6 +92,18 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
+    Sub C10_ErreurSurLaDerniereAdresseRendLaDetection()
+        Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00"}, IpFin:="127.0.0.5")
+            ' A brand entry without its OID, version and community: each answering address fails.
+            File.WriteAllText(Marques, "<Marques><KYOCERA Active=""True""><Mac>00-00-00</Mac></KYOCERA></Marques>")
+            File.Delete(Liste)
+            C.Sur(Sub() C.Fenetre.DetectionMachine.PerformClick())
+            Client.Attendre(Function() C.Sur(Function() C.Fenetre.DetectionMachine.Enabled) And File.Exists(Liste))
+            Assert.Contains("x024bis", File.ReadAllText(Path.Combine(Client.Geneva, "log", "LogFile" & DateTime.Now.ToString("M-yyyy") & ".txt")))
+        End Using
+    End Sub
+
+    <Fact>
     Sub C11_ScanMensuelAutomatique()
         Using C = Demarrer({"127.0.0.3 00-1B-A9-12-34-56"}, IpFin:="127.0.0.5", Mois:="13")
             Dim F = C.Fenetre

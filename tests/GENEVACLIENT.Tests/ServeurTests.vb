@@ -143,6 +143,22 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
+    Sub C7_EchecsSignalesSansBloquerNiPerdreLeRapport()
+        Deposer("MIBV5/MIB512.xml", "")
+        Using C As New Client(Machines())
+            ' An empty MIB database and none before: no report, and the test can be run again.
+            Assert.Contains("1/3 - Téléchargement des mises à jour: NG", Messages(C, Sub() C.Fenetre.TestEnvDonnees.PerformClick(), "1/3"))
+            Client.Attendre(Function() Not execution AndAlso C.Sur(Function() C.Fenetre.Cursor.Equals(Cursors.Default)))
+            ' The new connection file names a port where no server listens: the report is kept.
+            File.WriteAllText(Distant("MIBV5", "MIB512.xml"), Mib)
+            File.Move(Distant("ID", Client.Code & "_ID.xml"), Distant("ID", Client.Code & "_ID2.xml"))
+            File.WriteAllText(Distant("ID", Client.Code & "_ID2.xml"), File.ReadAllText(Distant("ID", Client.Code & "_ID2.xml")).Replace(">2121<", ">2199<"))
+            Assert.Contains("3/3 - Envoi du fichier: NG", Messages(C, Sub() C.Fenetre.TestEnvDonnees.PerformClick(), "3/3", 60))
+            Assert.True(File.Exists(Path.Combine(Client.Geneva, "temp", Client.Code & ".xml")))
+        End Using
+    End Sub
+
+    <Fact>
     Sub C8_EnvoiDepuisLeMenuSansMessage()
         Deposer()
         Using C As New Client(Machines())
