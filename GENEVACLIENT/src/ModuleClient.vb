@@ -94,7 +94,7 @@ Public Class MIB
 End Class
 #End Region
 
-Module Module1
+Module ModuleClient
 
 Public CheminAppData As String
 Public execution As Boolean
