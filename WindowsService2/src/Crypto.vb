@@ -22,21 +22,15 @@ Public Class Crypto
     End Function
     Public Shared Function EncryptBlocTxT(FileXmlToEncrypt As String, NomX As String) As String
 
-        Dim CodeCliInitial As String = Nothing
         Try
-            Dim ParamLoadVersion(4, 1) As String
-            CodeCliInitial = Nothing
             Dim temp As String = Nothing
-            Dim hashMD5 As Byte() = Nothing
-            Dim SecretString As String = Nothing
-            hashMD5 = MD5Hash(vtfe004.DrawForm1.BitMap05(54))
-            DES.Key = hashMD5
+            DES.Key = MD5Hash(vtfe004.DrawForm1.BitMap05(54))
             DES.Mode = CipherMode.ECB
             Dim Buffer As Byte() = System.IO.File.ReadAllBytes(FileXmlToEncrypt)
             temp = Convert.ToBase64String(DES.CreateEncryptor().TransformFinalBlock(Buffer, 0, Buffer.Length))
             '---------------------END CRYPTAGE --------------------------
             Dim iMax As Integer
-            Dim sVar, sMsg As String
+            Dim sVar As String
             Dim iCount, iVar As Integer
             sVar = NomX
             iMax = sVar.Length - 1
@@ -65,11 +59,8 @@ Public Class Crypto
 
             Dim idxMax As Integer
             Dim idxMin As Integer
-            Dim temp As String = Nothing
-            Dim hashMD5 As Byte() = Nothing
 
-            hashMD5 = MD5Hash(CodeCliInitial)
-            DES.Key = hashMD5
+            DES.Key = MD5Hash(CodeCliInitial)
             DES.Mode = CipherMode.ECB
             Dim SauvegardeCrypt As New List(Of ParamConnexion)
             idxMax = 4
@@ -115,9 +106,6 @@ Public Class Crypto
 
             Dim idxMax As Integer
             Dim idxMin As Integer
-            Dim temp As String = Nothing
-            Dim hashMD5 As Byte() = Nothing
-            Dim SecretString As String = Nothing
             Dim Buffer As Byte()
             Dim CrypteMemo As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
@@ -125,8 +113,7 @@ Public Class Crypto
                 CrypteMemo = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
             End Using
 
-            hashMD5 = MD5Hash(CodeCliInitial)
-            DES.Key = hashMD5
+            DES.Key = MD5Hash(CodeCliInitial)
             DES.Mode = CipherMode.ECB
             Dim SauvegardeCrypt As New List(Of ParamConnexion)
             For Each p As ParamConnexion In CrypteMemo
@@ -209,8 +196,6 @@ Public Class Crypto
             Dim Buffer As Byte()
             Dim idxMax As Integer
             Dim idxMin As Integer
-            Dim temp As String = Nothing
-            Dim hashMD5 As Byte() = Nothing
             Dim SauvegardeCrypt As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
             Using xmlSearializeRead As New StreamReader(FileXmlToDerypt, Encoding.UTF8)

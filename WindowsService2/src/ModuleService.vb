@@ -168,9 +168,9 @@ Module ModuleService
             If File.Exists(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml") Then
                 Dim i = 0
                 Dim ListeMachines As New List(Of Machines)
-                Dim Machinessss As XmlSerializer = New XmlSerializer(GetType(List(Of Machines)))
+                Dim serializer As XmlSerializer = New XmlSerializer(GetType(List(Of Machines)))
                 Using accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Machines\ListeMachines.xml", System.Text.Encoding.UTF8)
-                    ListeMachines = CType(Machinessss.Deserialize(accountsStream), List(Of Machines))
+                    ListeMachines = CType(serializer.Deserialize(accountsStream), List(Of Machines))
                 End Using
                 'dimensioner le tableau
                 ReDim TABLEAU_MACHINES(ListeMachines.Count - 1, 8)
@@ -274,9 +274,9 @@ Module ModuleService
         Try
             If File.Exists(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml") Then
                 Dim ListeParam As New List(Of Parametres)
-                Dim Param As XmlSerializer = New XmlSerializer(GetType(List(Of Parametres)))
+                Dim serializer As XmlSerializer = New XmlSerializer(GetType(List(Of Parametres)))
                 Using accountsStream As New IO.StreamReader(System.Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\Param\Parametres.xml", System.Text.Encoding.UTF8)
-                    ListeParam = CType(Param.Deserialize(accountsStream), List(Of Parametres))
+                    ListeParam = CType(serializer.Deserialize(accountsStream), List(Of Parametres))
                 End Using
 
                 ' Only the first Parametres entry is used; any further entries in the file are
@@ -446,56 +446,56 @@ Module ModuleService
 
     'retourne le nom du fichier le plus récent + son chemin d'accès
     Public Function SearchFileName(ByVal PathName As String, CheminComplet As Boolean) As String
-        Dim FiNaReal As String = Nothing ' Sera rempli avec le chemin d'accès complet au fichier.
-        Dim FiNaPath As String = Nothing ' Va recevoir le chemin d'accès complet au fichier que l'on vient de trouver.
-        Dim FiNaTempo As String = Nothing 'Va recevoir le chemin d'accès complet au fichier que l'on vient de trouver lorsque cela concerne les autres boucles que la première.
-        Dim DeDuBoNK As Date
-        Dim DdbReMp As Date           'Date du fichier ayant été trouvé en premier par le script dans le dossier.
-        Dim DdbTirem As Date          'Date placée dans DdbReMp lorsque le script trouve une autre date ayant été modifiée plus récemment que la première mentionnée.
+        Dim FichierRetenu As String = Nothing ' Sera rempli avec le chemin d'accès complet au fichier.
+        Dim FichierPrecedent As String = Nothing ' Va recevoir le chemin d'accès complet au fichier que l'on vient de trouver.
+        Dim FichierLu As String = Nothing 'Va recevoir le chemin d'accès complet au fichier que l'on vient de trouver lorsque cela concerne les autres boucles que la première.
+        Dim DateElemLu As Date
+        Dim DateFichierPrecedent As Date           'Date du fichier ayant été trouvé en premier par le script dans le dossier.
+        Dim DatePlusRecente As Date          'Date placée dans DateFichierPrecedent lorsque le script trouve une autre date ayant été modifiée plus récemment que la première mentionnée.
 
-        ' IStar counts the xml files seen. The first file only seeds DdbReMp and FiNaPath. The
-        ' second is compared with the first, and every later one with the running best in
-        ' DdbTirem.
-        Dim IStar As Integer = 0      'Pour s'assurer que le traitement se fait cycliquement sauf pour le premier cycle.
+        ' cpt counts the xml files seen. The first file only seeds DateFichierPrecedent and
+        ' FichierPrecedent. The second is compared with the first, and every later one with the
+        ' running best in DatePlusRecente.
+        Dim cpt As Integer = 0      'Pour s'assurer que le traitement se fait cycliquement sauf pour le premier cycle.
 
         '----------------------------------TRAITEMENT DE TOUT LES FICHIERS----------------------------------'
         Try
             With New IO.DirectoryInfo(PathName)
-                Dim UdsNgm As Integer = .GetFiles("*.xml", SearchOption.TopDirectoryOnly).Count
+                Dim nbFichiers As Integer = .GetFiles("*.xml", SearchOption.TopDirectoryOnly).Count
 
                 '----------------------------------SECTION DU TRAITEMENT DU CAS OU IL NY A QU'UN SEUL FICHIER----------------------------------'
-                If UdsNgm = 1 Then
+                If nbFichiers = 1 Then
 
-                    For Each NmrGun As IO.FileInfo In .GetFiles("*.xml", SearchOption.TopDirectoryOnly)
-                        If NmrGun.Name.Contains(".xml") Then
+                    For Each fil As IO.FileInfo In .GetFiles("*.xml", SearchOption.TopDirectoryOnly)
+                        If fil.Name.Contains(".xml") Then
                             If CheminComplet = True Then
-                                FiNaReal = PathName & NmrGun.Name
+                                FichierRetenu = PathName & fil.Name
                             Else
-                                FiNaReal = NmrGun.Name
+                                FichierRetenu = fil.Name
                             End If
                         Else
 
                             If CheminComplet = True Then
-                                FiNaReal = PathName & "Fichier introuvable.txt"
+                                FichierRetenu = PathName & "Fichier introuvable.txt"
                             Else
-                                FiNaReal = "Fichier introuvable.txt"
+                                FichierRetenu = "Fichier introuvable.txt"
                             End If
                         End If
-                    Next NmrGun
+                    Next fil
 
                     '----------------------------------SECTION DU TRAITEMENT DU CAS OU IL YA + D'UN SEUL FICHIER----------------------------------'
-                ElseIf UdsNgm > 1 Then
+                ElseIf nbFichiers > 1 Then
                     '****************************************************************************************************'  
                     'Ici on ira chercher l'information de chaque fichier contenu dans le dossier parametre dans la variable'
-                    'UdsNgm jusqu'à ce que l'on trouve le dernier fichier ayant été modifié en tenant compte de la date'
+                    'nbFichiers jusqu'à ce que l'on trouve le dernier fichier ayant été modifié en tenant compte de la date'
                     '*****************************************************************************************************' 
 
-                    For Each NmrGun As IO.FileInfo In .GetFiles("*.xml", SearchOption.TopDirectoryOnly)
-                        If NmrGun.Name.Contains(".xml") Then
-                            IStar += 1
-                            If IStar > 1 Then
+                    For Each fil As IO.FileInfo In .GetFiles("*.xml", SearchOption.TopDirectoryOnly)
+                        If fil.Name.Contains(".xml") Then
+                            cpt += 1
+                            If cpt > 1 Then
                                 ' Après avoir vérifié que l'on est au moins au deuxième tour dans le cycle, on vérifie cela:
-                                DeDuBoNK = NmrGun.LastWriteTime
+                                DateElemLu = fil.LastWriteTime
 
                                 If CheminComplet = True Then
                                     ' LastWriteTime is compared with its time of day, and the
@@ -503,9 +503,9 @@ Module ModuleService
                                     ' same instant tie and the one enumerated first keeps the win.
                                     ' For example, A written on day 3, B on day 5 at 09:00 and C
                                     ' on day 5 at 18:00 gives C.
-                                    FiNaTempo = PathName & NmrGun.Name
+                                    FichierLu = PathName & fil.Name
                                 Else
-                                    FiNaTempo = NmrGun.Name
+                                    FichierLu = fil.Name
                                 End If
 
 
@@ -513,36 +513,36 @@ Module ModuleService
                                 ' si le deuxième a été modifié après on le déclare comme étant le fichier à utiliser pour les fonctions suivantes,'
                                 ' la prochaine vérification ce fera avec le fichier ayant été déclaré comme étant le premier jusqu'à ce que tout '
                                 ' les fichiers aient étaient vérifié et seulement le plus récent est sélectionné' 
-                                If IStar = 2 Then 'Ici on vérifie si on est dans le premier tour de la boucle
+                                If cpt = 2 Then 'Ici on vérifie si on est dans le premier tour de la boucle
 
-                                    If DeDuBoNK > DdbReMp Then
-                                        FiNaReal = FiNaTempo
-                                        DdbTirem = DeDuBoNK
+                                    If DateElemLu > DateFichierPrecedent Then
+                                        FichierRetenu = FichierLu
+                                        DatePlusRecente = DateElemLu
                                     Else
-                                        FiNaReal = FiNaPath
-                                        DdbTirem = DdbReMp
+                                        FichierRetenu = FichierPrecedent
+                                        DatePlusRecente = DateFichierPrecedent
                                     End If
 
-                                ElseIf IStar > 2 Then 'Ici on vérifie si on est dans les autres tour de la boucle
+                                ElseIf cpt > 2 Then 'Ici on vérifie si on est dans les autres tour de la boucle
 
-                                    If DeDuBoNK > DdbTirem Then
-                                        DdbTirem = DeDuBoNK
-                                        FiNaReal = FiNaTempo
+                                    If DateElemLu > DatePlusRecente Then
+                                        DatePlusRecente = DateElemLu
+                                        FichierRetenu = FichierLu
                                     End If
                                 End If
 
                             End If
                             ' Ici, nous remplissons ces deux variables pour s'assurer de pouvoir faire la différence lorsque l'on passe la vérification ci-haut.
 
-                            DdbReMp = NmrGun.LastWriteTime ' La première fois que le prog passera par là, il donnera comme date de modification, la date du premier fichier trouvé.
-                            If CheminComplet = True Then FiNaPath = PathName & NmrGun.Name Else FiNaPath = NmrGun.Name
+                            DateFichierPrecedent = fil.LastWriteTime ' La première fois que le prog passera par là, il donnera comme date de modification, la date du premier fichier trouvé.
+                            If CheminComplet = True Then FichierPrecedent = PathName & fil.Name Else FichierPrecedent = fil.Name
 
                         Else
 
                             If CheminComplet = True Then
-                                FiNaReal = PathName & "Fichier introuvable.txt"
+                                FichierRetenu = PathName & "Fichier introuvable.txt"
                             Else
-                                FiNaReal = "Fichier introuvable.txt"
+                                FichierRetenu = "Fichier introuvable.txt"
                             End If
                         End If
 
@@ -553,26 +553,26 @@ Module ModuleService
                     ' plus "Fichier introuvable.txt". Callers test it with File.Exists rather than
                     ' checking for Nothing.
                     If CheminComplet = True Then
-                        FiNaReal = PathName & "Fichier introuvable.txt"
+                        FichierRetenu = PathName & "Fichier introuvable.txt"
                     Else
-                        FiNaReal = "Fichier introuvable.txt"
+                        FichierRetenu = "Fichier introuvable.txt"
                     End If
                 End If
 
-                Return FiNaReal
+                Return FichierRetenu
             End With
 
         Catch
             ' Avec cet ajout, si le futur dossier n'est pas récupérer, le logiciel saura quand même fonctionner et fournissant tout les éléments
             ' nécéssaire pour évité d'avoir une erreur lors du traitement avec le chemin d'accès.
             If CheminComplet = True Then
-                FiNaReal = PathName & "Fichier introuvable.txt"
+                FichierRetenu = PathName & "Fichier introuvable.txt"
             Else
-                FiNaReal = "Fichier introuvable.txt"
+                FichierRetenu = "Fichier introuvable.txt"
             End If
 
 
-            Return FiNaReal
+            Return FichierRetenu
         End Try
     End Function
 
@@ -636,7 +636,6 @@ Module ModuleService
                     Else
                         nom.LoginAnonymous()
                     End If
-                    Dim connection As Boolean = nom.Connected
                     '=================================================================================
                     Return nom
                 Else
@@ -670,7 +669,6 @@ Module ModuleService
                     nom.Connection.RemoteEndPoint.Port = MonPort
                     nom.Connect()
                     nom.Authenticate(MonLogin, MonPassWord)
-                    Dim ConnexionEtat As Boolean = nom.State
                     Return nom
                 Else
                     Return nom
