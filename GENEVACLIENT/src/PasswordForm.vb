@@ -1,7 +1,7 @@
 Imports System.IO
 
 Public Class PasswordForm
-    Private Sub MotDePasse_load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub PasswordForm_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
             CheminAppData = Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)
             ' More than one process with this name means another instance is running, so this one
@@ -82,7 +82,7 @@ Public Class PasswordForm
         End If
     End Sub
 
-    Private Sub FermerAppli2_Click(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub PasswordForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Closing is cancelled only in Normal state; when minimized, the close goes through.
         If Me.WindowState = CType(FormWindowState.Normal, FormWindowState) Then
 

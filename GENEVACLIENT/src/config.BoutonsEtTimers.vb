@@ -462,7 +462,7 @@ Partial Public Class config
         End If
     End Sub
 
-    Private Sub FermerToolStripMenuItem_Click(ByVal sender As System.Object, _
+    Private Sub FermerAppli_Click(ByVal sender As System.Object, _
                                               ByVal e As System.EventArgs) Handles FermerAppli.Click
 
         ' evenement fermeture de l'appli
@@ -476,7 +476,7 @@ Partial Public Class config
             End If
         End If
     End Sub
-    Private Sub FermerAppli_Click(ByVal sender As Object, _
+    Private Sub config_FormClosing(ByVal sender As Object, _
                                   ByVal e As FormClosingEventArgs) Handles Me.FormClosing
 
 
@@ -500,7 +500,7 @@ Partial Public Class config
         End If
     End Sub
 
-    Private Sub notification_double_Click(ByVal sender As System.Object, _
+    Private Sub Notification1_DoubleClick(ByVal sender As System.Object, _
                                           ByVal e As System.EventArgs) Handles Notification1.DoubleClick
 
         ' Double-clicking the tray icon toggles: a visible window is hidden, a minimized one

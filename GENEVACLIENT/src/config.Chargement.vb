@@ -17,7 +17,7 @@ Partial Public Class config
     ''' list, sets the scan range, checks the customer ID file and starts the timers. Any exception
     ''' ends the rest of this method in the Catch at the bottom and is logged as x000.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub config_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
 
             ' The form lives only behind the tray icon, so it is kept out of the taskbar and
@@ -263,8 +263,8 @@ Partial Public Class config
 
                 ' These handlers are added only after the loaded values are set, so those
                 ' assignments do not reach them through this wiring.
-                AddHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_CheckedChanged
-                AddHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_CheckedChanged
+                AddHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_ValueChanged
+                AddHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_ValueChanged
                 AddHandler AutoScanCkeck.CheckedChanged, AddressOf AutoScanCkeck_CheckedChanged
                 AddHandler SwitchBtnProxy.ValueChanged, AddressOf SwitchBtnProxy_ValueChanged
                 ' The first tick comes after 60 s, then every 3 500 000 ms (about 58 min). The

@@ -77,23 +77,20 @@ Partial Public Class config
         MdpServ.Text = MonPassWord
     End Sub
 
-    ''' <summary>
-    ''' The tooltip opens on MouseEnter and closes on MouseLeave, despite the Click names.
-    ''' </summary>
-    Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.MouseEnter
+    Private Sub PictureBox2_MouseEnter(sender As Object, e As EventArgs) Handles PictureBox2.MouseEnter
         BalloonTip1.ShowBalloon(PictureBox2)
     End Sub
 
 
-    Private Sub PictureBox2_Click1(sender As Object, e As EventArgs) Handles PictureBox2.MouseLeave
+    Private Sub PictureBox2_MouseLeave(sender As Object, e As EventArgs) Handles PictureBox2.MouseLeave
         BalloonTip1.CloseBalloon()
     End Sub
 
-    Private Sub PictureBox3_Click(sender As Object, e As EventArgs) Handles PictureBox3.MouseEnter
+    Private Sub PictureBox3_MouseEnter(sender As Object, e As EventArgs) Handles PictureBox3.MouseEnter
         BalloonTip2.ShowBalloon(PictureBox3)
     End Sub
 
-    Private Sub PictureBox3_Click1(sender As Object, e As EventArgs) Handles PictureBox3.MouseLeave
+    Private Sub PictureBox3_MouseLeave(sender As Object, e As EventArgs) Handles PictureBox3.MouseLeave
         BalloonTip2.CloseBalloon()
     End Sub
 
@@ -161,38 +158,37 @@ Partial Public Class config
 
 
     ''' <summary>
-    ''' Bound to LostFocus despite the name. The value is copied only while the proxy is on, so
-    ''' edits made while it is off are dropped.
+    ''' The value is copied only while the proxy is on, so edits made while it is off are dropped.
     ''' </summary>
-    Private Sub AdresseProxy_TextChanged(sender As Object, e As EventArgs) Handles AdresseProxy.LostFocus
+    Private Sub AdresseProxy_LostFocus(sender As Object, e As EventArgs) Handles AdresseProxy.LostFocus
         If SwitchBtnProxy.Value = True Then
             ParamProxyAdr = AdresseProxy.Text
         End If
     End Sub
 
 
-    Private Sub PortProxy_ValueChanged(sender As Object, e As EventArgs) Handles PortProxy.LostFocus
+    Private Sub PortProxy_LostFocus(sender As Object, e As EventArgs) Handles PortProxy.LostFocus
         If SwitchBtnProxy.Value = True Then
             ParamProxyPort = PortProxy.Value
         End If
     End Sub
 
 
-    Private Sub IdProxy_TextChanged(sender As Object, e As EventArgs) Handles IdProxy.LostFocus
+    Private Sub IdProxy_LostFocus(sender As Object, e As EventArgs) Handles IdProxy.LostFocus
         If SwitchBtnProxy.Value = True Then
             ParamProxyId = IdProxy.Text
         End If
     End Sub
 
 
-    Private Sub MdpProxy_TextChanged(sender As Object, e As EventArgs) Handles MdpProxy.LostFocus
+    Private Sub MdpProxy_LostFocus(sender As Object, e As EventArgs) Handles MdpProxy.LostFocus
         If SwitchBtnProxy.Value = True Then
             ParamProxyMdp = MdpProxy.Text
         End If
     End Sub
 
 
-    Private Sub TypeProxy_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TypeProxy.LostFocus
+    Private Sub TypeProxy_LostFocus(sender As Object, e As EventArgs) Handles TypeProxy.LostFocus
         If SwitchBtnProxy.Value = True Then
             ParamProxyType = TypeProxy.SelectedItem.ToString
         End If

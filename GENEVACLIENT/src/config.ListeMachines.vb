@@ -23,7 +23,7 @@ Partial Public Class config
     ''' then save. A location can also be renamed. Every failure on the add path removes the row
     ''' being added.
     ''' </summary>
-    Private Sub TableauImp_Click(ByVal sender As Object, ByVal e As CellEditEventArgs) Handles TableauImp.AfterCellEditComplete
+    Private Sub TableauImp_AfterCellEditComplete(ByVal sender As Object, ByVal e As CellEditEventArgs) Handles TableauImp.AfterCellEditComplete
 
         Try
             'Quand il y a eu un insert de donnée dans le tableau ou que la cellule soit plus utilisé, alors on enregistre le tableau dans le fichier XML
@@ -399,7 +399,7 @@ Partial Public Class config
         End Try
     End Function
 
-    Private Sub CodeCli_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CodeCli.LostFocus
+    Private Sub CodeCli_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles CodeCli.LostFocus
         Try
             ' CodeCliChange holds the last saved value. An empty field is never saved, so the code
             ' cannot be cleared from here.
@@ -417,7 +417,7 @@ Partial Public Class config
         End Try
     End Sub
 
-    Private Sub VilleCli_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles VilleCli.LostFocus
+    Private Sub VilleCli_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles VilleCli.LostFocus
         Try
             If VilleCliChange <> VilleCli.Text And VilleCli.Text <> "" Then
                 VilleCli.Text = CleanText(VilleCli.Text)
@@ -430,7 +430,7 @@ Partial Public Class config
         End Try
     End Sub
 
-    Private Sub MailCli_TextChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MailClient.LostFocus
+    Private Sub MailClient_LostFocus(ByVal sender As Object, ByVal e As EventArgs) Handles MailClient.LostFocus
         Try
             If MailCliChange <> MailClient.Text And MailClient.Text <> "" Then
                 ' The mail is not passed through CleanText, which would strip "@" and ".".

@@ -539,7 +539,7 @@ Partial Public Class config
     End Sub
 
 
-    Private Sub TableauImp_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TableauImp.NodeDoubleClick
+    Private Sub TableauImp_NodeDoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TableauImp.NodeDoubleClick
 
         If TableauImp.SelectedNode.Cells.GetByColumnName("IPAdresse").Images.ImageIndex <> 0 And Not TableauImp.SelectedNode.SelectedCell.ColumnHeader.Name = "Localisation" Then
             Dim web As String
@@ -550,7 +550,7 @@ Partial Public Class config
     End Sub
 
 
-    Private Sub ScanIPdebut_button(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.ButtonCustomClick
+    Private Sub ScanIPdebut_ButtonCustomClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.ButtonCustomClick
 
         ScanIPdebut.IsInputReadOnly = False
 
@@ -560,14 +560,14 @@ Partial Public Class config
         ScanIPdebut.SelectNextInputField()
 
     End Sub
-    Private Sub ScanIPdebut_CHANGE(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.TextChanged
+    Private Sub ScanIPdebut_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.TextChanged
         ' While an octet is being typed the address may be empty or incomplete: the range keeps
         ' its last whole value.
         If Not System.Text.RegularExpressions.Regex.IsMatch(If(ScanIPdebut.Value, ""), "^\d+\.\d+\.\d+\.\d+$") Then Exit Sub
         ChiffreDebutPlageScan = CType(ScanIPdebut.Value.Split("."c).GetValue(3), Integer)
         IpLocale = CType(ScanIPdebut.Value.Split("."c).GetValue(0) & "." & ScanIPdebut.Value.Split("."c).GetValue(1) & "." & ScanIPdebut.Value.Split("."c).GetValue(2) & ".", String)
     End Sub
-    Private Sub ScanIPdebut_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.Validated
+    Private Sub ScanIPdebut_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.Validated
 
         If Not ScanIPdebut.Value.EndsWith("." & CType(1, String)) Then
             ParamIpDebut = ScanIPdebut.Value
@@ -581,18 +581,18 @@ Partial Public Class config
     End Sub
 
 
-    Private Sub ScanIPfin_button(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.ButtonCustomClick
+    Private Sub ScanIPfin_ButtonCustomClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.ButtonCustomClick
         ScanIPfin.IsInputReadOnly = False
 
         ScanIPfin.SelectNextInputField()
         ScanIPfin.SelectNextInputField()
         ScanIPfin.SelectNextInputField()
     End Sub
-    Private Sub ScanIPfin_CHANGE(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.TextChanged
+    Private Sub ScanIPfin_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.TextChanged
         If Not System.Text.RegularExpressions.Regex.IsMatch(If(ScanIPfin.Value, ""), "^\d+\.\d+\.\d+\.\d+$") Then Exit Sub
         ChiffreFinPlageScan = CType(ScanIPfin.Value.Split("."c).GetValue(3), Integer)
     End Sub
-    Private Sub ScanIPfin_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.Validated
+    Private Sub ScanIPfin_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.Validated
 
         ' An end address ending in "254" is saved as "", and any other end address is stored.
         If Not ScanIPfin.Value.EndsWith(CType(254, String)) Then
@@ -715,7 +715,7 @@ Partial Public Class config
     ''' Turning the mode on disables the mail field and saves "1" with no prompt. Turning it off
     ''' needs confirmation, with No as the default button; declining sets the switch back on.
     ''' </summary>
-    Private Sub MdeAnonyme_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MdeAnonyme_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If MdeAnonyme.Value Then
             MailClient.Enabled = False
             ParamAnonyme = "1"
@@ -735,7 +735,7 @@ Partial Public Class config
     ''' Turning encryption on saves "1" directly. Turning it off saves "0" only after a confirmed
     ''' warning; otherwise the switch is set back on.
     ''' </summary>
-    Private Sub CheckCrypt_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub CheckCrypt_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         If Not CheckCrypt.Value Then
             If MessageBoxEx.Show("Attention en désactivant cette option vous n'êtes plus en accord " & Environment.NewLine & "avec le réglement européen sur la protection des données." & Environment.NewLine & "Voulez-vous vraiment effectuer ce changement ?", "Information de sécurité", MessageBoxButtons.YesNo, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                 ParamCrypted = "0"

@@ -292,15 +292,15 @@ Partial Public Class config
                         ' unchecks it.
                         If IsNumeric(xParmCrypted) Then
                             ' The handler is detached while the value is set, so applying a
-                            ' received value does not run CheckCrypt_CheckedChanged.
-                            RemoveHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_CheckedChanged
+                            ' received value does not run CheckCrypt_ValueChanged.
+                            RemoveHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_ValueChanged
                             ParamCrypted = xParmCrypted
                             If ParamCrypted = 1 Then
                                 CheckCrypt.Value = True
                             Else
                                 CheckCrypt.Value = False
                             End If
-                            AddHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_CheckedChanged
+                            AddHandler CheckCrypt.ValueChanged, AddressOf CheckCrypt_ValueChanged
                         End If
                     End If
 
@@ -322,14 +322,14 @@ Partial Public Class config
                         If IsNumeric(xParamAnonyme) Then
                             ' Detached for the same reason as CheckCrypt above, and reattached
                             ' once the value is set.
-                            RemoveHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_CheckedChanged
+                            RemoveHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_ValueChanged
                             ParamAnonyme = xParamAnonyme
                             If ParamAnonyme = 1 Then
                                 MdeAnonyme.Value = True
                             Else
                                 MdeAnonyme.Value = False
                             End If
-                            AddHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_CheckedChanged
+                            AddHandler MdeAnonyme.ValueChanged, AddressOf MdeAnonyme_ValueChanged
 
                         End If
                     End If
