@@ -20,7 +20,6 @@ Public Class Crypto
 
             Dim i As Integer
 
-            Dim sInputFile As String = Nothing
             Dim sEncryptFile As String = Nothing
             Dim byteIn As Byte() = Nothing
 
@@ -214,7 +213,7 @@ Public Class Crypto
             DES.Mode = CipherMode.ECB
 
             'variable decryptage
-            Dim sOuputFile As String = Nothing
+            Dim TypeConnexion As String = Nothing
             Dim byteOut As Byte() = Nothing
             Dim cpt As Integer = 0
             Dim myPara As New List(Of ParamConnexion)
@@ -230,8 +229,8 @@ Public Class Crypto
             For Each value In myPara
                 byteOut = Convert.FromBase64String(value.Type)
 
-                sOuputFile = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
-                Select Case sOuputFile
+                TypeConnexion = UTF8Encoding.UTF8.GetString(DES.CreateDecryptor().TransformFinalBlock(byteOut, 0, byteOut.Length))
+                Select Case TypeConnexion
                     Case "FTP"
                         TabFTP(0, 1) = value.Host
                         TabFTP(1, 1) = value.Port

@@ -274,12 +274,12 @@ End Function
 #End Region
 
 Public Function SearchFileName(ByVal PathName As String, ByVal CheminComplet As Boolean) As String
-    Dim Filename As String = Nothing
-    Dim FilenameOne As String = Nothing
-    Dim FilenameTwo As String = Nothing
-    Dim DateCreationFileOne As Date
-    Dim DateCreationFileTwo As Date
-    Dim DateCreationElemLu As Date
+    Dim FichierRetenu As String = Nothing
+    Dim FichierLu As String = Nothing
+    Dim FichierPrecedent As String = Nothing
+    Dim DateFichierPrecedent As Date
+    Dim DatePlusRecente As Date
+    Dim DateElemLu As Date
     Dim cpt As Integer = 0
 
     Try
@@ -291,15 +291,15 @@ Public Function SearchFileName(ByVal PathName As String, ByVal CheminComplet As 
             For Each fil In dir.GetFiles("*.xml", System.IO.SearchOption.TopDirectoryOnly)
                 If fil.Name.Contains(".xml") Then
                     If CheminComplet Then
-                        Filename = PathName & fil.Name
+                        FichierRetenu = PathName & fil.Name
                     Else
-                        Filename = fil.Name
+                        FichierRetenu = fil.Name
                     End If
                 Else
                     If CheminComplet Then
-                        Filename = PathName & "Fichier introuvable.txt"
+                        FichierRetenu = PathName & "Fichier introuvable.txt"
                     Else
-                        Filename = "Fichier introuvable.txt"
+                        FichierRetenu = "Fichier introuvable.txt"
                     End If
                 End If
             Next
@@ -309,62 +309,62 @@ Public Function SearchFileName(ByVal PathName As String, ByVal CheminComplet As 
                 If fil.Name.Contains(".xml") Then
                     cpt += 1
                     If cpt > 1 Then
-                        DateCreationElemLu = fil.LastWriteTime
+                        DateElemLu = fil.LastWriteTime
 
                         If CheminComplet Then
-                            FilenameOne = PathName & fil.Name
+                            FichierLu = PathName & fil.Name
                         Else
-                            FilenameOne = fil.Name
+                            FichierLu = fil.Name
                         End If
 
                         If cpt = 2 Then
-                            If DateCreationElemLu > DateCreationFileOne Then
-                                Filename = FilenameOne
-                                DateCreationFileTwo = DateCreationElemLu
+                            If DateElemLu > DateFichierPrecedent Then
+                                FichierRetenu = FichierLu
+                                DatePlusRecente = DateElemLu
                             Else
-                                Filename = FilenameTwo
-                                DateCreationFileTwo = DateCreationFileOne
+                                FichierRetenu = FichierPrecedent
+                                DatePlusRecente = DateFichierPrecedent
                             End If
 
                         ElseIf cpt > 2 Then
-                            If DateCreationElemLu > DateCreationFileTwo Then
-                                DateCreationFileTwo = DateCreationElemLu
-                                Filename = FilenameOne
+                            If DateElemLu > DatePlusRecente Then
+                                DatePlusRecente = DateElemLu
+                                FichierRetenu = FichierLu
                             End If
                         End If
                     End If
 
-                    DateCreationFileOne = fil.LastWriteTime
+                    DateFichierPrecedent = fil.LastWriteTime
                     If CheminComplet Then
-                        FilenameTwo = PathName & fil.Name
+                        FichierPrecedent = PathName & fil.Name
                     Else
-                        FilenameTwo = fil.Name
+                        FichierPrecedent = fil.Name
                     End If
                 Else
                     If CheminComplet Then
-                        Filename = PathName & "Fichier introuvable.txt"
+                        FichierRetenu = PathName & "Fichier introuvable.txt"
                     Else
-                        Filename = "Fichier introuvable.txt"
+                        FichierRetenu = "Fichier introuvable.txt"
                     End If
                 End If
             Next
 
         ElseIf nbFichiers = 0 Then
             If CheminComplet Then
-                Filename = PathName & "Fichier introuvable.txt"
+                FichierRetenu = PathName & "Fichier introuvable.txt"
             Else
-                Filename = "Fichier introuvable.txt"
+                FichierRetenu = "Fichier introuvable.txt"
             End If
         End If
 
-        Return Filename
+        Return FichierRetenu
     Catch ex As Exception
         If CheminComplet Then
-            Filename = PathName & "Fichier introuvable.txt"
+            FichierRetenu = PathName & "Fichier introuvable.txt"
         Else
-            Filename = "Fichier introuvable.txt"
+            FichierRetenu = "Fichier introuvable.txt"
         End If
-        Return Filename
+        Return FichierRetenu
     End Try
 End Function
 
@@ -442,7 +442,6 @@ Public Class MaConnectionFTP
                 Else
                     MonFtp.LoginAnonymous()
                 End If
-                Dim Connecte = MonFtp.Connected
                 Return MonFtp
             Else
                 Return MonFtp
@@ -463,7 +462,7 @@ Public Class MaConnectionSFTP
         Dim lic As New Dart.Ssh.License()
         lic.Set("YOUR-DART-SSH-LICENSE-KEY")
 
-        Dim MonFtp As New Sftp
+        Dim MonSftp As New Sftp
 
         Try
             If File.Exists(SearchFileName(CheminAppData & "\ZalbeTra\Geneva\ID\", True)) Then
@@ -474,24 +473,22 @@ Public Class MaConnectionSFTP
                         proxy.Port = CInt(ParamProxyPort)
                         proxy.Username = ParamProxyId
                         proxy.Password = ParamProxyMdp
-                        MonFtp.Connection.Proxy = proxy
+                        MonSftp.Connection.Proxy = proxy
                     End If
                 End If
 
-                MonFtp.Connection.RemoteEndPoint.HostNameOrAddress = MonHost
-                MonFtp.Connection.RemoteEndPoint.Port = CInt(MonPort)
-                MonFtp.Connect()
-                MonFtp.Authenticate(MonLogin, MonPassWord)
-
-                Dim Connecte = MonFtp.State
-                Return MonFtp
+                MonSftp.Connection.RemoteEndPoint.HostNameOrAddress = MonHost
+                MonSftp.Connection.RemoteEndPoint.Port = CInt(MonPort)
+                MonSftp.Connect()
+                MonSftp.Authenticate(MonLogin, MonPassWord)
+                Return MonSftp
             Else
-                Return MonFtp
+                Return MonSftp
             End If
 
         Catch ex As Exception
             erreur("- Erreur x105 déconnexion du serveur SFTP [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
-            Return MonFtp
+            Return MonSftp
         End Try
 
     End Function

@@ -36,14 +36,14 @@ Public Class PasswordForm
                 Else
                     Dim serializer As System.Xml.Serialization.XmlSerializer
                     Dim stream As System.IO.FileStream
-                    Dim LISTEactionsCOMMUN As New List(Of Parametres)
+                    Dim ListeParametres As New List(Of Parametres)
 
-                    LISTEactionsCOMMUN.Add(New Parametres("False", "", "0", "True", "", "", "", "", "0", "1", "1", "SFTP", "0"))
+                    ListeParametres.Add(New Parametres("False", "", "0", "True", "", "", "", "", "0", "1", "1", "SFTP", "0"))
                     stream = System.IO.File.Create(Application.CommonAppDataPath & "\Param\" & "Parametres.xml")
                     ' The file holds a List(Of Parametres), so readers must deserialize that same
                     ' type.
                     serializer = New System.Xml.Serialization.XmlSerializer(GetType(List(Of Parametres)))
-                    serializer.Serialize(stream, LISTEactionsCOMMUN)
+                    serializer.Serialize(stream, ListeParametres)
                     stream.Close()
                 End If
             End If
@@ -84,7 +84,7 @@ Public Class PasswordForm
 
     Private Sub PasswordForm_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         ' Closing is cancelled only in Normal state; when minimized, the close goes through.
-        If Me.WindowState = CType(FormWindowState.Normal, FormWindowState) Then
+        If Me.WindowState = FormWindowState.Normal Then
 
             e.Cancel = True
             Me.WindowState = FormWindowState.Minimized

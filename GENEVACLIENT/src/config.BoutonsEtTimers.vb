@@ -21,18 +21,18 @@ Partial Public Class config
     ' déclaration variable globale (plage d'adresse pour le scan auto des adresses ips)
 
     Public Sub AffichListeMarque() ' procédure pour initialiser la liste des marques de photocopieur afin si besoin de publier ses propres javascript pour les photocopieurs autres que xerox et kyocra
-        dim listeModeles as string
-        Dim derniereverssiongeneva as String
+        dim fichierMarques as string
+        Dim MarqueActivee as String
         try
             
-            listeModeles = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\",True)
+            fichierMarques = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\",True)
             ' Default used only when no brand element is read; each brand overwrites it with its
             ' own first attribute.
-            derniereverssiongeneva = "True"
+            MarqueActivee = "True"
            
-            If System.IO.File.Exists(listeModeles) Then
+            If System.IO.File.Exists(fichierMarques) Then
                 dim docxml As New XmlDocument
-                docxml.Load(listeModeles)
+                docxml.Load(fichierMarques)
                         
                         
                 For Each listeMarqueModele As XmlNode In docxml.ChildNodes
@@ -41,8 +41,8 @@ Partial Public Class config
                         If Marque.Name <> "#comment" Then
                             ' Reads the first attribute by position; a brand element without
                             ' attributes throws and the catch stops the whole list with x070.
-                            derniereverssiongeneva = Marque.Attributes.Item(0).Value
-                            ListeMarques.Nodes.Add(StructureTableauMarques(Marque.Name, derniereverssiongeneva))
+                            MarqueActivee = Marque.Attributes.Item(0).Value
+                            ListeMarques.Nodes.Add(StructureTableauMarques(Marque.Name, MarqueActivee))
                         End If
                     Next
                 Next
@@ -100,7 +100,7 @@ Partial Public Class config
                     logFileModelIsPresent = True
                 End If
                         
-                If MonType = "SFTP" = True Then
+                If MonType = "SFTP" Then
                     mySftp = MaConnectionSFTP.Connection
                     Using mySftp
                         ' Uploads only when State equals 3; any other state skips both files and
@@ -481,7 +481,7 @@ Partial Public Class config
 
 
         ' evenement fermeture del'appli
-        If Me.WindowState = 0 Then
+        If Me.WindowState = FormWindowState.Normal Then
             If CodeCli.Text <> "" Or VilleCli.Text <> "" Then
                 e.Cancel = True
                 Me.WindowState = FormWindowState.Minimized
@@ -505,7 +505,7 @@ Partial Public Class config
 
         ' Double-clicking the tray icon toggles: a visible window is hidden, a minimized one
         ' brings up the password form instead of this form.
-        If Me.WindowState = 0 Then
+        If Me.WindowState = FormWindowState.Normal Then
             Me.WindowState = FormWindowState.Minimized
             Me.ShowInTaskbar = False
             Me.Visible = False

@@ -80,10 +80,10 @@ Partial Public Class config
                         MdpProxy.Text = ParamProxyMdp
                     End If
                 End If
-                Dim ListeMibCliet As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MIBV5\", False)
+                Dim FichierMib As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MIBV5\", False)
                 ' The version shown is the text before the first dot of the file name found in the
                 ' MIBV5 folder.
-                VersionMIB.Text = "Version de la base de recherche: " & ListeMibCliet.Split(".").First
+                VersionMIB.Text = "Version de la base de recherche: " & FichierMib.Split(".").First
                 'chargement de la liste des machines
                 If System.IO.File.Exists(Windows.Forms.Application.CommonAppDataPath & "\Machines\ListeMachines.xml") Then
                     Dim L As List(Of Machines) = New List(Of Machines)
@@ -237,10 +237,10 @@ Partial Public Class config
                     End If
 
                     'Téléchargmnt de la liste des marques
-                    Dim mar As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\", True)
+                    Dim FichierMarques As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MARQUES\", True)
                     ' The brand download runs on its own Thread, which is a foreground thread by
                     ' default, so the process stays alive until it ends.
-                    If Not (System.IO.File.Exists(mar)) Then
+                    If Not (System.IO.File.Exists(FichierMarques)) Then
                         Dim T As New Thread(AddressOf ThreadTelechargeMarque)
                         T.Start()
                     End If

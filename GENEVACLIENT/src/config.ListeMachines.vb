@@ -74,7 +74,7 @@ Partial Public Class config
                             Dim SnmpCom As String = "public" 'On met la chaine de communauté par default
                             Dim SnmpType As String = "v2" 'On met v2 par default
                             Dim Modele As String = Nothing
-                            Dim SnmpMac As String = Nothing
+                            Dim OidModele As String = Nothing
                             Dim MachineFound As Boolean = False
                             Dim Version As SnmpSharpNet.SnmpVersion = SnmpSharpNet.SnmpVersion.Ver2
                             Dim IpMachine As String = Nothing
@@ -107,7 +107,7 @@ Partial Public Class config
                                                         nodeAObserver.Cells.GetByColumnName("Communaute").Text = SnmpCom
                                                         SnmpType = node2.Attributes.Item(1).Value 'Récupération du type de snmp 
                                                         nodeAObserver.Cells.GetByColumnName("SnmpTypeUse").Text = SnmpType
-                                                        SnmpMac = node2.Attributes.Item(0).Value
+                                                        OidModele = node2.Attributes.Item(0).Value
                                                         MachineFound = True
                                                         Exit For
                                                     End If
@@ -120,7 +120,7 @@ Partial Public Class config
                                 Next
 
                                 'Si on a trouvé la machine dans le fichier XML
-                                If MachineFound And SnmpMac <> Nothing Then
+                                If MachineFound And OidModele <> Nothing Then
                                     ' An unrecognised version text keeps the Ver2 default set
                                     ' above.
                                     Select Case SnmpType
@@ -133,7 +133,7 @@ Partial Public Class config
                                     End Select
 
                                     IpMachine = nodeAObserver.Cells.GetByColumnName("IPAdresse").Text
-                                    Dim AdressOid() As String = {SnmpMac}
+                                    Dim AdressOid() As String = {OidModele}
 
                                     Dim snmp As New SnmpSharpNet.SimpleSnmp(IpMachine, SnmpCom)
 
@@ -147,7 +147,7 @@ Partial Public Class config
 
                                     ' Nothing means no answer, so the row is dropped and the error
                                     ' is logged.
-                                    Dim resul As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.[Get](Version, AdressOid)
+                                    Dim resul As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.Get(Version, AdressOid)
 
                                     If resul IsNot Nothing Then
                                         For Each kvp As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
@@ -156,11 +156,11 @@ Partial Public Class config
                                             ' order. The "version" case cuts before that word, so
                                             ' "KX-100 version 3" gives "KX-100".
                                             If Modele.Contains(";") Then
-                                                Modele = Modele.Split(CChar(";")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" "c)
                                             ElseIf Modele.Contains("/") Then
-                                                Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" "c)
                                             ElseIf Modele.Contains("version") Then
-                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" "c)
                                             End If
                                             nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                             nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -198,7 +198,7 @@ Partial Public Class config
                                         Exit Sub
                                     End If
 
-                                    Dim resul As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.[Get](SnmpSharpNet.SnmpVersion.Ver2, AdressOid)
+                                    Dim resul As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.Get(SnmpSharpNet.SnmpVersion.Ver2, AdressOid)
 
                                     If resul IsNot Nothing Then
                                         For Each kvp As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
@@ -221,7 +221,7 @@ Partial Public Class config
                                                     Exit Sub
                                                 End If
 
-                                                resul = snmp.[Get](SnmpSharpNet.SnmpVersion.Ver2, AdressOid)
+                                                resul = snmp.Get(SnmpSharpNet.SnmpVersion.Ver2, AdressOid)
 
                                                 If resul IsNot Nothing Then
                                                     For Each kvp2 As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
@@ -232,11 +232,11 @@ Partial Public Class config
                                             End If
 
                                             If Modele.Contains(";") Then
-                                                Modele = Modele.Split(CChar(";")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" "c)
                                             ElseIf Modele.Contains("/") Then
-                                                Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" "c)
                                             ElseIf Modele.Contains("version") Then
-                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" "c)
                                             End If
                                             nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                             nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -255,7 +255,7 @@ Partial Public Class config
                                     Else
                                         ' With no answer over v2c, the same OID is retried with v1
                                         ' before the row is given up.
-                                        resul = snmp.[Get](SnmpSharpNet.SnmpVersion.Ver1, AdressOid)
+                                        resul = snmp.Get(SnmpSharpNet.SnmpVersion.Ver1, AdressOid)
 
                                         If resul IsNot Nothing Then
                                             For Each kvp As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
@@ -273,7 +273,7 @@ Partial Public Class config
                                                         Exit Sub
                                                     End If
 
-                                                    resul = snmp.[Get](SnmpSharpNet.SnmpVersion.Ver1, AdressOid)
+                                                    resul = snmp.Get(SnmpSharpNet.SnmpVersion.Ver1, AdressOid)
 
                                                     If resul IsNot Nothing Then
                                                         For Each kvp3 As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In resul
@@ -284,11 +284,11 @@ Partial Public Class config
                                                 End If
 
                                                 If Modele.Contains(";") Then
-                                                    Modele = Modele.Split(CChar(";")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                    Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" "c)
                                                 ElseIf Modele.Contains("/") Then
-                                                    Modele = Modele.Split(CChar("/")).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                    Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" "c)
                                                 ElseIf Modele.Contains("version") Then
-                                                    Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(CChar(" "))
+                                                    Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" "c)
                                                 End If
                                                 nodeAObserver.Cells.GetByColumnName("Modele").Text = Modele
                                                 nodeAObserver.Cells.GetByColumnName("MarqueUse").Text = "Null"
@@ -380,7 +380,7 @@ Partial Public Class config
             ' later dropped by the regex. "Salle réunion 2" gives "SALLE_REUNION_2".
             ChaineCaractere = ChaineCaractere.Replace("é", "e").Replace("è", "e")
             ChaineCaractere = ChaineCaractere.ToUpper
-            ChaineCaractere = ChaineCaractere.Trim(CChar(" "))
+            ChaineCaractere = ChaineCaractere.Trim(" "c)
             ChaineCaractere = ChaineCaractere.Replace(" ", "_")
             Return Regex.Replace(ChaineCaractere, "[^A-Za-z0-9_]", "")
         Catch ex As System.Text.RegularExpressions.RegexMatchTimeoutException
@@ -392,7 +392,7 @@ Partial Public Class config
         Try
             ChaineCaractere = ChaineCaractere.Replace("é", "e").Replace("è", "e")
             ChaineCaractere = ChaineCaractere.ToUpper
-            ChaineCaractere = ChaineCaractere.Trim(CChar(" "))
+            ChaineCaractere = ChaineCaractere.Trim(" "c)
             Return Regex.Replace(ChaineCaractere, "[^A-Z0-9._-]", "")
         Catch ex As System.Text.RegularExpressions.RegexMatchTimeoutException
             Return ChaineCaractere
@@ -564,9 +564,9 @@ Partial Public Class config
     Public Sub InvokeAjoutNode(ByVal IpX As String, ByVal MacX As String, ByVal ModelX As String, ByVal CommunauteX As String, ByVal SnmpTypeX As String, ByVal MarqueX As String)
         ' Add returns the new row's index, which is used to set its image and context menu.
         ' Localisation is left empty and the origin is set to "Auto".
-        Dim trouve As Integer = TableauImp.Nodes.Add(StructureTableauImp(IpX, MacX, ModelX, "", CommunauteX, "Auto", DateTime.Now.Date, SnmpTypeX, MarqueX)) 'Ajout d'une ligne verte sur le panel
-        TableauImp.Nodes(trouve).Cells.GetByColumnName("IPAdresse").Images.ImageIndex = 1 'Affichage d'une image 
-        TableauImp.Nodes(trouve).ContextMenu = ClicDroit2
+        Dim index As Integer = TableauImp.Nodes.Add(StructureTableauImp(IpX, MacX, ModelX, "", CommunauteX, "Auto", DateTime.Now.Date, SnmpTypeX, MarqueX)) 'Ajout d'une ligne verte sur le panel
+        TableauImp.Nodes(index).Cells.GetByColumnName("IPAdresse").Images.ImageIndex = 1 'Affichage d'une image 
+        TableauImp.Nodes(index).ContextMenu = ClicDroit2
     End Sub
 
     ''' <summary>

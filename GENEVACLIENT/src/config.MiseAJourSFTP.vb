@@ -16,7 +16,7 @@ Partial Public Class config
     ''' </summary>
     Private Sub threadRecupNewMibSFTP(ByVal methode As Object)
         Dim erreurDL As Boolean = False
-        Dim message As String = methode
+        Dim methodman As String = methode
         Dim SSHConnect As New Sftp
         Using SSHConnect
             Try
@@ -33,7 +33,7 @@ Partial Public Class config
                     ' Nothing is connected unless the path returned by SearchFileName exists
                     ' locally. In that case the method ends with no log entry, and in manual mode
                     ' only the cursor is restored.
-                    If File.Exists(SearchFileName((CheminAppData & "\ZalbeTra\Geneva\ID\"), True)) = True Then
+                    If File.Exists(SearchFileName(CheminAppData & "\ZalbeTra\Geneva\ID\", True)) = True Then
                         ' # si le fichier ID est présent 
                         SSHConnect = MaConnectionSFTP.Connection
                     Else
@@ -42,7 +42,7 @@ Partial Public Class config
                         ' "manuel" means a user is waiting. Feedback is marshalled to the form
                         ' with Invoke because this runs on a worker thread. Any other value runs
                         ' silently apart from the log.
-                        If message = "manuel" Then
+                        If methodman = "manuel" Then
                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
                         End If
                         Exit Sub
@@ -52,12 +52,12 @@ Partial Public Class config
                     If Not SSHConnect.State = ConnectionState.Open Then
                         erreurDL = True
                         execution = False
-                        If message = "manuel" Then
+                        If methodman = "manuel" Then
                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
                         End If
-                        erreur(("- Erreur x006 impossible de se connecter au serveur SFTP [" & SSHConnect.State.ToString & "]" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                        erreur("- Erreur x006 impossible de se connecter au serveur SFTP [" & SSHConnect.State.ToString & "]" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                         SSHConnect.Close()
                         Exit Sub
                     End If
@@ -67,7 +67,7 @@ Partial Public Class config
                     ' start of ThreadRecupDonneesMachines.
                     erreurDL = True
                     execution = False
-                    erreur(("- Erreur x01011 impossible de ce connecter au serveur SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                    erreur("- Erreur x01011 impossible de ce connecter au serveur SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                 End Try
                 'recuperation des nom de chaque fichier 
                 Try
@@ -137,12 +137,12 @@ Partial Public Class config
                         If FileNameMib = "NULL" Or FileNameId = "NULL" Or FileNameMac = "NULL" Then
                             erreurDL = True
                             execution = False
-                            If message = "manuel" Then
+                            If methodman = "manuel" Then
                                 AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                 Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                 Invoke(New DelegateCursor(AddressOf InvokeCursor))
                             End If
-                            erreur(("- Erreur x007 impossible de trouver le fichier ID ou MIB ou MAC sur le serveur SFTP" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                            erreur("- Erreur x007 impossible de trouver le fichier ID ou MIB ou MAC sur le serveur SFTP" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                             SSHConnect.Close()
                             Exit Sub
                         End If
@@ -150,7 +150,7 @@ Partial Public Class config
                 Catch
                     erreurDL = True
                     execution = False
-                    erreur(("- Erreur x01012 impossible de vérifier l'éxistance des divers fichiers sur le SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                    erreur("- Erreur x01012 impossible de vérifier l'éxistance des divers fichiers sur le SFTP " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                 End Try
                 Try
                     ' Removes any local file named after the "NULL" marker from the ID folder.
@@ -171,13 +171,13 @@ Partial Public Class config
                                     File.Delete(fichier)
                                 Next
 
-                                SSHConnect.Get("ID/" & FileNameId, (CheminAppData & "\ZalbeTra\Geneva\ID\" & FileNameId))
+                                SSHConnect.Get("ID/" & FileNameId, CheminAppData & "\ZalbeTra\Geneva\ID\" & FileNameId)
                                 ''' vérification du crypto 
                                 If File.Exists(CheminAppData & "\ZalbeTra\Geneva\ID\" & FileNameId) = True Then
                                     If Crypto.Encrypt(FileNameId, CodeCli.Text) = "NG" Then
-                                        erreur(("- Erreur x008 impossible de crypter le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                                        erreur("- Erreur x008 impossible de crypter le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                                         execution = False
-                                        If message = "manuel" Then
+                                        If methodman = "manuel" Then
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
@@ -188,11 +188,11 @@ Partial Public Class config
 
                                     ' A successful decryption with CodeCli.Text is what lets the
                                     ' new parameters be applied on the UI thread.
-                                    If Crypto.Decrypt((CheminAppData & "\ZalbeTra\Geneva\ID\" & FileNameId), CodeCli.Text) = "OK" Then
+                                    If Crypto.Decrypt(CheminAppData & "\ZalbeTra\Geneva\ID\" & FileNameId, CodeCli.Text) = "OK" Then
                                         Invoke(New DelegateModifParam(AddressOf InvokeModifParam))
                                     Else
-                                        erreur(("- Erreur x008165 impossible de décrypter le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
-                                        If message = "manuel" Then
+                                        erreur("- Erreur x008165 impossible de décrypter le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
+                                        If methodman = "manuel" Then
                                             AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                                             Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                                             Invoke(New DelegateCursor(AddressOf InvokeCursor))
@@ -201,9 +201,9 @@ Partial Public Class config
                                         End If
                                     End If
                                 Else
-                                    erreur(("- Erreur x009 impossible de trouver le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                                    erreur("- Erreur x009 impossible de trouver le nouveau fichier ID " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                                     execution = False
-                                    If message = "manuel" Then
+                                    If methodman = "manuel" Then
                                         Invoke(New DelegateCursor(AddressOf InvokeCursor))
                                     End If
                                     SSHConnect.Close()
@@ -217,7 +217,7 @@ Partial Public Class config
                                 For Each fichier As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\MIBV5\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                                     File.Delete(fichier)
                                 Next
-                                SSHConnect.Get("MIBV5/" & FileNameMib, (CheminAppData & "\ZalbeTra\Geneva\MIBV5\" & FileNameMib))
+                                SSHConnect.Get("MIBV5/" & FileNameMib, CheminAppData & "\ZalbeTra\Geneva\MIBV5\" & FileNameMib)
                                 ' The version shown is the file name up to the first dot. For
                                 ' example, "abc.def.xml" gives "abc".
                                 Invoke(New DelegateModifVersionMib(AddressOf InvokeModifVersionMib), FileNameMib.Split("."c).GetValue(0).ToString)
@@ -229,7 +229,7 @@ Partial Public Class config
                                 For Each fichier As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\MARQUES\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                                     File.Delete(fichier)
                                 Next
-                                SSHConnect.Get("MARQUES/" & FileNameMac, (CheminAppData & "\ZalbeTra\Geneva\MARQUES\" & FileNameMac))
+                                SSHConnect.Get("MARQUES/" & FileNameMac, CheminAppData & "\ZalbeTra\Geneva\MARQUES\" & FileNameMac)
                             End If
                         End If
                         ' # client
@@ -238,15 +238,15 @@ Partial Public Class config
                                 For Each fichier As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp2\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                                     File.Delete(fichier)
                                 Next
-                                SSHConnect.Get("MIB_RECUP_MANUEL/" & FileChangeCli, (CheminAppData & "\ZalbeTra\Geneva\temp2\" & FileChangeCli))
+                                SSHConnect.Get("MIB_RECUP_MANUEL/" & FileChangeCli, CheminAppData & "\ZalbeTra\Geneva\temp2\" & FileChangeCli)
                                 ' The change list is deleted from the server right after the
                                 ' download, so each list is fetched and processed once. If Get
                                 ' throws, the jump to the outer Catch skips this Remove and the
                                 ' server copy stays for the next run.
                                 SSHConnect.Remove("MIB_RECUP_MANUEL/" & FileChangeCli)
                                 ' The worker receives the full local path of the downloaded list.
-                                Dim th4 As New Thread(AddressOf ThreadEnvoiListMIBManuel)
-                                th4.Start((CheminAppData & "\ZalbeTra\Geneva\temp2\" & FileChangeCli))
+                                Dim ThreadEnvoiMIBManuel As New Thread(AddressOf ThreadEnvoiListMIBManuel)
+                                ThreadEnvoiMIBManuel.Start(CheminAppData & "\ZalbeTra\Geneva\temp2\" & FileChangeCli)
                             Else
                                 ' A local file with the same name already exists, so the folder is
                                 ' only cleared. No processing thread is started and nothing is
@@ -262,10 +262,10 @@ Partial Public Class config
                                 For Each fichier As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp3\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                                     File.Delete(fichier)
                                 Next
-                                SSHConnect.Get("MODIFICATION/" & FileChangeCliDistance, (CheminAppData & "\ZalbeTra\Geneva\temp3\" & FileChangeCliDistance))
+                                SSHConnect.Get("MODIFICATION/" & FileChangeCliDistance, CheminAppData & "\ZalbeTra\Geneva\temp3\" & FileChangeCliDistance)
                                 SSHConnect.Remove("MODIFICATION/" & FileChangeCliDistance)
-                                Dim th5 As New Thread(AddressOf ThreadModifNomCliDistance)
-                                th5.Start((CheminAppData & "\ZalbeTra\Geneva\temp3\" & FileChangeCliDistance))
+                                Dim ThreadModif As New Thread(AddressOf ThreadModifNomCliDistance)
+                                ThreadModif.Start(CheminAppData & "\ZalbeTra\Geneva\temp3\" & FileChangeCliDistance)
                             Else
                                 For Each fichier As String In My.Computer.FileSystem.GetFiles(CheminAppData & "\ZalbeTra\Geneva\temp3\", FileIO.SearchOption.SearchTopLevelOnly, "*.xml")
                                     File.Delete(fichier)
@@ -278,10 +278,10 @@ Partial Public Class config
                 Catch ex As Exception
                     erreurDL = True
                     execution = False
-                    erreur(("- Erreur x01013 impossible de télécharger les divers fichiers du serveur SFTP [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                    erreur("- Erreur x01013 impossible de télécharger les divers fichiers du serveur SFTP [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                     SSHConnect.Close()
                 End Try
-                If message = "manuel" Then
+                If methodman = "manuel" Then
                     If erreurDL = False Then
                         AfficheErreur = "1/3 - Téléchargement des mises à jour: OK"
                     Else
@@ -291,16 +291,16 @@ Partial Public Class config
                 End If
                 ' Only the early Exit Sub paths skip this thread. The three inner Catch blocks
                 ' fall through to here.
-                Dim th1 As New Thread(AddressOf ThreadRecupDonneesMachines) With {.Name = "ThreadRecupDonneesMachines"}
-                th1.Start(message)
+                Dim ThreadRecupDonneesMachine As New Thread(AddressOf ThreadRecupDonneesMachines) With {.Name = "ThreadRecupDonneesMachines"}
+                ThreadRecupDonneesMachine.Start(methodman)
             Catch ex As Exception
                 execution = False
-                If message = "manuel" Then
+                If methodman = "manuel" Then
                     AfficheErreur = "1/3 - Téléchargement des mises à jour: NG"
                     Invoke(New DelegateErreur(AddressOf InvokeErreur), AfficheErreur)
                     Invoke(New DelegateCursor(AddressOf InvokeCursor))
                 End If
-                erreur(("- Erreur x010 impossible de télécharger la dernière version du fichier MIB sur le serveur SFTP [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine))
+                erreur("- Erreur x010 impossible de télécharger la dernière version du fichier MIB sur le serveur SFTP [" & ex.Message & "] " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & System.Environment.NewLine)
                 SSHConnect.Close()
             End Try
         End Using

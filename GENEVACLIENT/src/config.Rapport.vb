@@ -20,22 +20,20 @@ Partial Public Class config
         Try
             If TableauImp.Nodes.Count <> 0 Then
                 'Formation du nomFichier
-                Dim ModelMethodMat As String = Nothing
+                Dim TagModele As String = Nothing
                 Dim Communaute As String = "public"
                 Dim VersionSnmp As String = "v2"
                 Dim SnmpTypeUse As SnmpSharpNet.SnmpVersion = SnmpSharpNet.SnmpVersion.Ver2
-                Dim increment As Integer = 0
-                Dim nbre As Integer = 0
-                Dim nbreBisSysteme As Integer = 0
-                Dim IpHote As String = Nothing
+                Dim nbOid As Integer = 0
+                Dim indexOid As Integer = 0
+                Dim indexResultat As Integer = 0
                 Dim ModelMat As String = Nothing
                 Dim NomFichierXml As String = SearchFileName(CheminAppData & "\ZalbeTra\Geneva\MIBV5\", True)
                 Dim MacHote As String = Nothing
-                Dim MacAdresseGlob As String = "NULL"
+                Dim OidAlerte As String = "NULL"
                 Dim AlerteScan As Boolean = True
-                Dim increme As Integer = 0
-                Dim Ping As New System.Net.NetworkInformation.Ping
-                Dim Chaine As String = Nothing
+                Dim nbGetNext As Integer = 0
+                Dim IpMachine As String = Nothing
 
                 ' Without the model database file no report is built, saved or sent, and a
                 ' manual run ends here.
@@ -128,23 +126,23 @@ Partial Public Class config
 
                         ' Reset per device so that one device's alert root is never walked for the
                         ' next.
-                        MacAdresseGlob = "NULL"
+                        OidAlerte = "NULL"
 
-                        Dim Envoyer As New System.Net.NetworkInformation.Ping
+                        Dim pingSender As New System.Net.NetworkInformation.Ping
 
-                        Chaine = nodeMachine.Cells.GetByColumnName("IPAdresse").Text
+                        IpMachine = nodeMachine.Cells.GetByColumnName("IPAdresse").Text
 
                         ' 5 s ping timeout per device. A silent device is skipped, with a message
                         ' only in a manual run.
-                        Dim Reponse As System.Net.NetworkInformation.IPStatus = Envoyer.Send(Chaine, 5000).Status
-                        Envoyer.Dispose()
+                        Dim Reponse As System.Net.NetworkInformation.IPStatus = pingSender.Send(IpMachine, 5000).Status
+                        pingSender.Dispose()
                         If Reponse = System.Net.NetworkInformation.IPStatus.Success Then ' Permet de vérifier que l'hote de destination repond
 
                             ' The last-contact cell is updated on the UI thread for every
                             ' responding host, before the MAC check.
                             Invoke(New DelegateModifDateNode(AddressOf InvokeModifDateNode), New Object() {nodeMachine})
 
-                            MacHote = GetMac(Chaine)
+                            MacHote = GetMac(IpMachine)
 
                             ' A changed MAC starts a rescan of that IP on its own thread and stops
                             ' the loop. Devices after this one are not read in this pass, but the
@@ -153,7 +151,7 @@ Partial Public Class config
 
                                 'Appelle le nouveau thread
                                 Dim T As New Threading.Thread(AddressOf ThreadScanOneIp)
-                                T.Start(Chaine)
+                                T.Start(IpMachine)
 
                                 Exit For
 
@@ -162,11 +160,11 @@ Partial Public Class config
                                 ' Normalises the model text into the database tag, which is looked
                                 ' up with a leading "_". Example: "LaserJet 400/M401+" becomes the
                                 ' tag "_LaserJet_400M401-".
-                                ModelMethodMat = nodeMachine.Cells.GetByColumnName("Modele").Text.Replace(" ", "_").Replace("+", "-").Replace("/", "")
+                                TagModele = nodeMachine.Cells.GetByColumnName("Modele").Text.Replace(" ", "_").Replace("+", "-").Replace("/", "")
 
-                                If ModelMethodMat <> "" Then
+                                If TagModele <> "" Then
                                     'Si affichage du type de model
-                                    Dim nodeList As XmlNodeList = reader.DocumentElement.GetElementsByTagName("_" & ModelMethodMat)
+                                    Dim nodeList As XmlNodeList = reader.DocumentElement.GetElementsByTagName("_" & TagModele)
                                     If nodeList.Count > 0 Then
 
                                         ' The brand cell is filled from the database only while it
@@ -193,29 +191,29 @@ Partial Public Class config
                                             End If
                                         End If
 
-                                        increment = 0
-                                        nbre = 0
-                                        nbreBisSysteme = 0
+                                        nbOid = 0
+                                        indexOid = 0
+                                        indexResultat = 0
 
-                                        ' increment counts the children of every matching element,
+                                        ' nbOid counts the children of every matching element,
                                         ' but the fill loop below reads only the first one. The
                                         ' two agree only when the tag occurs once in the database.
                                         For Each node0 As XmlNode In nodeList
                                             'Scan du schéma (nombre d'ele par paquet et header)
                                             For Each Enfant As XmlNode In node0.ChildNodes
                                                 If Enfant.LocalName <> "Alerte" Then
-                                                    increment = increment + 1
+                                                    nbOid = nbOid + 1
                                                 End If
                                             Next
                                         Next
 
-                                        'Instanciation du tableau de declaration JEta et map:Model 
-                                        Dim arrayJEta(increment - 1) As String
-                                        Dim arraySNMPInfos(increment - 1) As String
+                                        'Instanciation du tableau des OID et map:Model 
+                                        Dim arrayOid(nbOid - 1) As String
+                                        Dim arraySNMPInfos(nbOid - 1) As String
 
                                         'Vider les tableaux
-                                        Array.Clear(arrayJEta, 0, increment - 1)
-                                        Array.Clear(arraySNMPInfos, 0, increment - 1)
+                                        Array.Clear(arrayOid, 0, nbOid - 1)
+                                        Array.Clear(arraySNMPInfos, 0, nbOid - 1)
 
                                         For Each node0 As XmlNode In nodeList
                                             'Scan du schéma (nombre d'ele par paquet et header)
@@ -223,29 +221,28 @@ Partial Public Class config
                                                 If Enfant.LocalName = "Alerte" Then
                                                     ' The Alerte child holds the root OID walked after
                                                     ' the Get. If several exist, the last one wins.
-                                                    MacAdresseGlob = Enfant.InnerText
+                                                    OidAlerte = Enfant.InnerText
                                                 Else
-                                                    ' arrayJEta holds the OIDs to query, and
+                                                    ' arrayOid holds the OIDs to query, and
                                                     ' arraySNMPInfos holds the output tag at the same
                                                     ' index. The two must stay aligned.
-                                                    arrayJEta(nbre) = Enfant.InnerText
-                                                    arraySNMPInfos(nbre) = Enfant.LocalName
-                                                    nbre = nbre + 1
+                                                    arrayOid(indexOid) = Enfant.InnerText
+                                                    arraySNMPInfos(indexOid) = Enfant.LocalName
+                                                    indexOid = indexOid + 1
                                                 End If
                                             Next
                                             Exit For
                                         Next
 
-                                        IpHote = Chaine
                                         Communaute = nodeMachine.Cells.GetByColumnName("Communaute").Text
 
                                         'Creation de la connexion SNMP
-                                        Dim Connecting As SnmpSharpNet.SimpleSnmp = New SnmpSharpNet.SimpleSnmp(IpHote, Communaute)
+                                        Dim snmp As SnmpSharpNet.SimpleSnmp = New SnmpSharpNet.SimpleSnmp(IpMachine, Communaute)
 
                                         ' An invalid host or community aborts the whole run, not
                                         ' just this device. Nothing is saved or uploaded, and
                                         ' execution is cleared.
-                                        If Not Connecting.Valid Then
+                                        If Not snmp.Valid Then
                                             erreur("- Erreur x011 Invalid hostname/community " + DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                                             If LanceParLaVue = "manuel" Then
                                                 Invoke(New DelegateCursor(AddressOf InvokeCursor))
@@ -270,7 +267,7 @@ Partial Public Class config
                                         End Select
 
                                         'Get the data from specified OIDs
-                                        Dim result As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = Connecting.Get(SnmpTypeUse, arrayJEta)
+                                        Dim result As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) = snmp.Get(SnmpTypeUse, arrayOid)
 
                                         'XML
                                         Dim node As XmlElement
@@ -315,7 +312,7 @@ Partial Public Class config
 
                                             If ParamAnonyme = "0" Then
                                                 element = doc.CreateElement("IpAdresse")
-                                                element.InnerText = Chaine
+                                                element.InnerText = IpMachine
                                                 node.AppendChild(element)
                                                 doc.DocumentElement.AppendChild(node)
                                             End If
@@ -337,58 +334,58 @@ Partial Public Class config
                                             ' which ends the run in the outer Catch.
                                             For Each key As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In result
 
-                                                If arraySNMPInfos(nbreBisSysteme) = "Model" AndAlso ModelMat <> Nothing Then
+                                                If arraySNMPInfos(indexResultat) = "Model" AndAlso ModelMat <> Nothing Then
                                                     element = doc.CreateElement("Model")
                                                     element.InnerText = ModelMat
                                                     node.AppendChild(element)
                                                     doc.DocumentElement.AppendChild(node)
-                                                    nbreBisSysteme = nbreBisSysteme + 1
+                                                    indexResultat = indexResultat + 1
                                                 Else
-                                                    element = doc.CreateElement(arraySNMPInfos(nbreBisSysteme))
+                                                    element = doc.CreateElement(arraySNMPInfos(indexResultat))
                                                     element.InnerText = key.Value.ToString()
                                                     node.AppendChild(element)
                                                     doc.DocumentElement.AppendChild(node)
-                                                    nbreBisSysteme = nbreBisSysteme + 1
+                                                    indexResultat = indexResultat + 1
                                                 End If
                                             Next
                                         Else
                                             'erreur infos
                                             If LanceParLaVue = "manuel" Then
-                                                AfficheErreur = "Le modèle [" + nodeMachine.Cells.GetByColumnName("Modele").Text + " (" + IpHote + ")]  ne retourne aucune valeur."
+                                                AfficheErreur = "Le modèle [" + nodeMachine.Cells.GetByColumnName("Modele").Text + " (" + IpMachine + ")]  ne retourne aucune valeur."
                                                 Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
                                             End If
-                                            erreur("- Erreur x012 aucune donnée machine pour le modèle [" + nodeMachine.Cells.GetByColumnName("Modele").Text + ", MAC:" + MacHote + ", IP:" + IpHote + "] " + DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") + Environment.NewLine)
+                                            erreur("- Erreur x012 aucune donnée machine pour le modèle [" + nodeMachine.Cells.GetByColumnName("Modele").Text + ", MAC:" + MacHote + ", IP:" + IpMachine + "] " + DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") + Environment.NewLine)
                                             'end erreur infos
                                             'Vider les tableaux
-                                            Array.Clear(arrayJEta, 0, increment - 1)
-                                            Array.Clear(arraySNMPInfos, 0, increment - 1)
+                                            Array.Clear(arrayOid, 0, nbOid - 1)
+                                            Array.Clear(arraySNMPInfos, 0, nbOid - 1)
                                             Continue For
                                         End If
 
                                         'ajout des infos alerte
                                         'Vider les tableaux
-                                        Array.Clear(arrayJEta, 0, increment - 1)
-                                        Array.Clear(arraySNMPInfos, 0, increment - 1)
+                                        Array.Clear(arrayOid, 0, nbOid - 1)
+                                        Array.Clear(arraySNMPInfos, 0, nbOid - 1)
 
                                         ' Walks the alert subtree with GetNext until a returned
-                                        ' OID falls outside the root. increme reaches 100 before
+                                        ' OID falls outside the root. nbGetNext reaches 100 before
                                         ' the 100th request, so at most 99 requests are sent. A
                                         ' Nothing result repeats the same OID until that cap is
                                         ' reached.
-                                        If MacAdresseGlob <> "NULL" Then
+                                        If OidAlerte <> "NULL" Then
 
-                                            Dim rootOid As New SnmpSharpNet.Oid(MacAdresseGlob)
+                                            Dim rootOid As New SnmpSharpNet.Oid(OidAlerte)
                                             Dim nextOid As SnmpSharpNet.Oid = rootOid
-                                            increme = 0
+                                            nbGetNext = 0
                                             AlerteScan = True
                                             While (AlerteScan)
 
-                                                increme = increme + 1
-                                                If increme >= 100 Then
+                                                nbGetNext = nbGetNext + 1
+                                                If nbGetNext >= 100 Then
                                                     Exit While
                                                 End If
 
-                                                result = Connecting.GetNext(SnmpTypeUse, New String() {nextOid.ToString()})
+                                                result = snmp.GetNext(SnmpTypeUse, New String() {nextOid.ToString()})
                                                 If result IsNot Nothing Then
                                                     'inside tree repeat evaluation that next oid is part of root oid
                                                     For Each key As KeyValuePair(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType) In result
@@ -418,7 +415,7 @@ Partial Public Class config
                                         'Recup des données
                                         If LanceParLaVue = "manuel" Then
                                             Dim tThreadEnvoiMIBList As New Threading.Thread(AddressOf ThreadEnvoiListMIB)
-                                            tThreadEnvoiMIBList.Start(Chaine + ";" + nodeMachine.Cells.GetByColumnName("SnmpTypeUse").Text)
+                                            tThreadEnvoiMIBList.Start(IpMachine + ";" + nodeMachine.Cells.GetByColumnName("SnmpTypeUse").Text)
 
                                             AfficheErreur = "Le modèle [" + nodeMachine.Cells.GetByColumnName("Modele").Text + "] n'existe pas dans la base."
                                             Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
@@ -435,7 +432,7 @@ Partial Public Class config
                         Else
                             If LanceParLaVue = "manuel" Then
 
-                                AfficheErreur = "L'hôte de destination " + Chaine + " ne répond pas."
+                                AfficheErreur = "L'hôte de destination " + IpMachine + " ne répond pas."
                                 Invoke(New DelegateErreur(AddressOf InvokeErreur), New Object() {AfficheErreur})
 
                             End If

@@ -20,16 +20,6 @@ Partial Public Class config
     Inherits DevComponents.DotNetBar.Metro.MetroAppForm
 
 
-#Region "Déclaration des variables"
-
-#End Region
-
-#Region "Module spécifique Test Ping pour récupérer Adresse IP"
-
-
-#End Region
-
-
 #Region "Scan Réseau automatique - Récupération des Adresses Mac et Ip"
 
     ''' <summary>
@@ -45,14 +35,13 @@ Partial Public Class config
             Dim MacFoundandValid As Boolean = False
 
             Dim MacFound As String = Nothing
-            Dim IpDebut As String = Nothing
-            Dim IpImp As String = Nothing
+            Dim PrefixeMac As String = Nothing
             Dim pingSender As New Ping
 
 
             'Recherche dans le fichier xml Mac Adresse
             Dim IpHote As String = Nothing
-            Dim MdpHote As String = Nothing
+            Dim OidModele As String = Nothing
             Dim CommunityHote As String = "public"
             Dim VersionHote As String = "v2"
             ' Only the brand checklist can set this to False; every other outcome leaves the
@@ -72,7 +61,7 @@ Partial Public Class config
             pingSender.Dispose()
             If Reponse = IPStatus.Success Then
 
-                Dim Verif As String = Nothing
+                Dim Modele As String = Nothing
 
 
                 'déclaration de la valeur snmpversion
@@ -100,11 +89,11 @@ Partial Public Class config
                     'Récupère l'adresse Mac de l'adresse IP concernée
                     MacFound = GetMac(IpHote)
                     'sauvegarde du fabricant (optmisation recherche)
-                    IpDebut = MacFound.Substring(0, 8)
+                    PrefixeMac = MacFound.Substring(0, 8)
 
                     'recherche dans le fichier xml "ConfigMac"
                     For Each root As XmlNode In fichierxml.ChildNodes
-                        ' IpDebut is the first 8 characters of the MAC, for example "00-1B-A9"
+                        ' PrefixeMac is the first 8 characters of the MAC, for example "00-1B-A9"
                         ' from "00-1B-A9-12-34-56". It must equal a Mac element's text exactly. A
                         ' MAC shorter than 8 characters makes Substring throw, which is logged as
                         ' x018 and adds nothing.
@@ -119,14 +108,14 @@ Partial Public Class config
                                 If parent.Attributes.Item(0).Value = "True" Then
                                     For Each Element As XmlNode In parent.ChildNodes
                                         If Element.LocalName = "Mac" Then
-                                            If Element.InnerText = IpDebut Then
+                                            If Element.InnerText = PrefixeMac Then
                                                 ' The Mac attributes are read by position: 0 is the
                                                 ' OID queried later, 1 is the SNMP version and 2 is
                                                 ' the community. Reordering them in the file swaps
                                                 ' these values.
                                                 CommunityHote = Element.Attributes.Item(2).Value
                                                 VersionHote = Element.Attributes.Item(1).Value
-                                                MdpHote = Element.Attributes.Item(0).Value
+                                                OidModele = Element.Attributes.Item(0).Value
                                                 MacFoundandValid = True
                                                 Exit For
                                             End If
@@ -147,7 +136,7 @@ Partial Public Class config
 
                     ' A match with an empty attribute 0 counts as unmatched, because there would
                     ' be no OID to query.
-                    If MacFoundandValid And MdpHote <> vbNullString Then
+                    If MacFoundandValid And OidModele <> vbNullString Then
 
                         ' From here the flag is reused to mean "already listed with the same MAC",
                         ' which skips the SNMP model lookup.
@@ -179,12 +168,11 @@ Partial Public Class config
 
                             ' Reached for a new IP or a changed MAC. The single OID requested
                             ' comes from the matched Mac entry.
-                            Dim adresseip() As String
-                            IpImp = IpHote
-                            adresseip = New String() {MdpHote}
+                            Dim RequeteOid() As String
+                            RequeteOid = New String() {OidModele}
 
 
-                            Dim snmp As New SimpleSnmp(IpImp, CommunityHote)
+                            Dim snmp As New SimpleSnmp(IpHote, CommunityHote)
 
                             If Not snmp.Valid Then
                                 erreur("- Erreur x025 Invalid hostname/community " & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -204,29 +192,29 @@ Partial Public Class config
                             End Select
 
                             Dim oids As Dictionary(Of Oid, AsnType)
-                            oids = snmp.Get(snmpversion, adresseip)
+                            oids = snmp.Get(snmpversion, RequeteOid)
 
                             If oids IsNot Nothing Then
                                 For Each id As KeyValuePair(Of Oid, AsnType) In oids
 
                                     ' Only the first returned value is examined; the Exit For
                                     ' after the If chain ends the loop in every case.
-                                    Verif = id.Value.ToString
+                                    Modele = id.Value.ToString
 
                                     ' The model is cut before the first ";", else before the first
                                     ' "/", else before the word "version". For example "LaserJet
                                     ' 400; FW 2.1" gives "LaserJet 400", and "Model X version 3"
                                     ' gives "Model X".
-                                    If Verif.Contains(";") Then
-                                        Verif = Verif.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
+                                    If Modele.Contains(";") Then
+                                        Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
                                         Exit For
                                     Else
-                                        If Verif.Contains("/") Then
-                                            Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
+                                        If Modele.Contains("/") Then
+                                            Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                             Exit For
                                         Else
-                                            If Verif.Contains("version") Then
-                                                Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                            If Modele.Contains("version") Then
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                                 Exit For
                                             End If
                                         End If
@@ -241,7 +229,7 @@ Partial Public Class config
                                     ' A brand left unchecked in the list rejects the printer when
                                     ' its name appears anywhere in the model text, compared
                                     ' case-insensitively.
-                                    If node.Cells(0).Checked = False And Verif.ToUpper.Contains(node.Cells(0).Text.ToUpper) Then
+                                    If node.Cells(0).Checked = False And Modele.ToUpper.Contains(node.Cells(0).Text.ToUpper) Then
                                         ConstructeurImpValid = False
                                         Exit For
                                     End If
@@ -250,7 +238,7 @@ Partial Public Class config
 
                                 'SI IMPRIMANTE VALIDE ALORS ON INSERE
                                 If ConstructeurImpValid Then
-                                    Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Verif, CommunityHote, VersionHote, "Null")
+                                    Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Modele, CommunityHote, VersionHote, "Null")
                                 End If
 
                             Else
@@ -258,23 +246,23 @@ Partial Public Class config
                                 ' The first request returned Nothing, so it is sent once more with
                                 ' the same host, community and OID. If this also fails, nothing is
                                 ' inserted and no error is logged.
-                                oids = snmp.Get(snmpversion, adresseip)
+                                oids = snmp.Get(snmpversion, RequeteOid)
 
                                 If oids IsNot Nothing Then
                                     For Each id As KeyValuePair(Of Oid, AsnType) In oids
 
-                                        Verif = id.Value.ToString
+                                        Modele = id.Value.ToString
 
-                                        If Verif.Contains(";") Then
-                                            Verif = Verif.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
+                                        If Modele.Contains(";") Then
+                                            Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
                                             Exit For
                                         Else
-                                            If Verif.Contains("/") Then
-                                                Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
+                                            If Modele.Contains("/") Then
+                                                Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                                 Exit For
                                             Else
-                                                If Verif.Contains("version") Then
-                                                    Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                                If Modele.Contains("version") Then
+                                                    Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                                     Exit For
                                                 End If
                                             End If
@@ -285,7 +273,7 @@ Partial Public Class config
 
                                     'si liste des imprimantes non validés
                                     For Each node As DevComponents.AdvTree.Node In ListeMarques.Nodes
-                                        If node.Cells(0).Checked = False And Verif.ToUpper.Contains(node.Cells(0).Text.ToUpper) Then
+                                        If node.Cells(0).Checked = False And Modele.ToUpper.Contains(node.Cells(0).Text.ToUpper) Then
                                             ConstructeurImpValid = False
                                             Exit For
                                         End If
@@ -294,7 +282,7 @@ Partial Public Class config
 
                                     'SI IMPRIMANTE VALIDE ALORS ON INSERE
                                     If ConstructeurImpValid Then
-                                        Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Verif, CommunityHote, VersionHote, "Null")
+                                        Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Modele, CommunityHote, VersionHote, "Null")
                                     End If
 
 
@@ -309,15 +297,14 @@ Partial Public Class config
 
                         'Si MacAdresse inconnu alors on cherche par Mib (vendor)
 
-                        Dim adresseip() As String
-                        IpImp = IpHote
+                        Dim RequeteOid() As String
                         ' Unknown prefix: the query falls back to the standard HOST-RESOURCES-MIB
                         ' device description of device 1, using community "public", with v2 first
                         ' and then v1.
-                        adresseip = New String() {"1.3.6.1.2.1.25.3.2.1.3.1"}
+                        RequeteOid = New String() {"1.3.6.1.2.1.25.3.2.1.3.1"}
 
 
-                        Dim snmp As New SimpleSnmp(IpImp, "public")
+                        Dim snmp As New SimpleSnmp(IpHote, "public")
 
                         If Not snmp.Valid Then
                             erreur("- Erreur x018A adresse IP invalide" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -325,48 +312,48 @@ Partial Public Class config
                         End If
 
                         Dim oids As Dictionary(Of Oid, AsnType)
-                        oids = snmp.Get(SnmpVersion.Ver2, adresseip)
+                        oids = snmp.Get(SnmpVersion.Ver2, RequeteOid)
 
 
                         If oids IsNot Nothing Then
                             For Each id As KeyValuePair(Of Oid, AsnType) In oids
 
-                                Verif = id.Value.ToString
+                                Modele = id.Value.ToString
 
                                 'si le modele de l'imprimante est inconnu  / le secteur Samsung peut avoir un flux modèle inconnu donc il faut forcer vers 1.3.6.1.2.1.1.1.0 pour avoir l'info
-                                If Verif.Contains("Samsung") Or Verif.Contains("KONICA") Or Verif.Contains("DEVELOP") Or Verif.Contains("Lexmark") Or Verif.Contains("Xerox") Or Verif.Contains("Canon") Then
+                                If Modele.Contains("Samsung") Or Modele.Contains("KONICA") Or Modele.Contains("DEVELOP") Or Modele.Contains("Lexmark") Or Modele.Contains("Xerox") Or Modele.Contains("Canon") Then
                                     ' For these brands the device description is replaced by the
                                     ' standard sysDescr.0 value. The matching is case-sensitive,
                                     ' so "KONICA" and "DEVELOP" must appear in upper case.
-                                    adresseip = New String() {"1.3.6.1.2.1.1.1.0"}
+                                    RequeteOid = New String() {"1.3.6.1.2.1.1.1.0"}
 
-                                    snmp = New SimpleSnmp(IpImp, "public")
+                                    snmp = New SimpleSnmp(IpHote, "public")
 
                                     If Not snmp.Valid Then
                                         erreur("- Erreur x018B adresse IP invalide" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                                         Exit Sub
                                     End If
 
-                                    ' If sysDescr returns Nothing, Verif keeps the device
+                                    ' If sysDescr returns Nothing, Modele keeps the device
                                     ' description text.
-                                    oids = snmp.Get(SnmpVersion.Ver2, adresseip)
+                                    oids = snmp.Get(SnmpVersion.Ver2, RequeteOid)
                                     If oids IsNot Nothing Then
                                         For Each id1 As KeyValuePair(Of Oid, AsnType) In oids
-                                            Verif = id1.Value.ToString
+                                            Modele = id1.Value.ToString
                                             Exit For
                                         Next
                                     End If
                                 End If
 
 
-                                If Verif.Contains(";") Then
-                                    Verif = Verif.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
+                                If Modele.Contains(";") Then
+                                    Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
                                 Else
-                                    If Verif.Contains("/") Then
-                                        Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
+                                    If Modele.Contains("/") Then
+                                        Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                     Else
-                                        If Verif.Contains("version") Then
-                                            Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                        If Modele.Contains("version") Then
+                                            Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                         End If
                                     End If
                                 End If
@@ -374,7 +361,7 @@ Partial Public Class config
 
                                 ' On this path the brand checklist is not consulted. The printer
                                 ' is inserted with "public" and the version that answered.
-                                Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Verif, "public", "v2", "Null")
+                                Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Modele, "public", "v2", "Null")
 
                                 Exit For
                             Next
@@ -382,7 +369,7 @@ Partial Public Class config
                             ' A MAC of "00-00-00-00-00-00" is inserted but not logged as a missing
                             ' model.
                             If Not MacFound = "00-00-00-00-00-00" Then
-                                LogModelManquant("Le modèle [" & Verif & ", mac: " & MacFound & "] n'existe pas dans la base MIB" & Environment.NewLine)
+                                LogModelManquant("Le modèle [" & Modele & ", mac: " & MacFound & "] n'existe pas dans la base MIB" & Environment.NewLine)
                             End If
 
 
@@ -391,29 +378,29 @@ Partial Public Class config
 
                             ' v2 returned Nothing, so the same OID is tried with SNMP v1, and the
                             ' insert records "v1".
-                            oids = snmp.Get(SnmpVersion.Ver1, adresseip)
+                            oids = snmp.Get(SnmpVersion.Ver1, RequeteOid)
 
                             If oids IsNot Nothing Then
                                 For Each id As KeyValuePair(Of Oid, AsnType) In oids
 
-                                    Verif = id.Value.ToString
+                                    Modele = id.Value.ToString
 
 
                                     'si le modele de l'imprimante est inconnu  / le secteur Samsung peut avoir un flux modèle inconnu donc il faut forcer vers 1.3.6.1.2.1.1.1.0 pour avoir l'info
-                                    If Verif.Contains("Samsung") Or Verif.Contains("KONICA") Or Verif.Contains("DEVELOP") Or Verif.Contains("Lexmark") Or Verif.Contains("Xerox") Or Verif.Contains("Canon") Then
-                                        adresseip = New String() {"1.3.6.1.2.1.1.1.0"}
+                                    If Modele.Contains("Samsung") Or Modele.Contains("KONICA") Or Modele.Contains("DEVELOP") Or Modele.Contains("Lexmark") Or Modele.Contains("Xerox") Or Modele.Contains("Canon") Then
+                                        RequeteOid = New String() {"1.3.6.1.2.1.1.1.0"}
 
-                                        snmp = New SimpleSnmp(IpImp, "public")
+                                        snmp = New SimpleSnmp(IpHote, "public")
 
                                         If Not snmp.Valid Then
                                             erreur("- Erreur x018C adresse IP invalide" & DateTime.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
                                             Exit Sub
                                         End If
 
-                                        oids = snmp.Get(SnmpVersion.Ver1, adresseip)
+                                        oids = snmp.Get(SnmpVersion.Ver1, RequeteOid)
                                         If oids IsNot Nothing Then
                                             For Each id1 As KeyValuePair(Of Oid, AsnType) In oids
-                                                Verif = id1.Value.ToString
+                                                Modele = id1.Value.ToString
                                                 Exit For
                                             Next
                                         End If
@@ -421,27 +408,27 @@ Partial Public Class config
 
 
 
-                                    If Verif.Contains(";") Then
-                                        Verif = Verif.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
+                                    If Modele.Contains(";") Then
+                                        Modele = Modele.Split(";"c).GetValue(0).ToString.TrimEnd(" ")
                                     Else
-                                        If Verif.Contains("/") Then
-                                            Verif = Verif.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
+                                        If Modele.Contains("/") Then
+                                            Modele = Modele.Split("/"c).GetValue(0).ToString.TrimEnd(" ")
                                         Else
-                                            If Verif.Contains("version") Then
-                                                Verif = Verif.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                            If Modele.Contains("version") Then
+                                                Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
                                             End If
                                         End If
                                     End If
 
 
-                                    Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Verif, "public", "v1", "Null")
+                                    Me.Invoke(New DelegateModifNode(AddressOf InvokeModifNode), IpHote, MacFound, Modele, "public", "v1", "Null")
 
                                     Exit For
 
                                 Next
 
                                 If Not MacFound = "00-00-00-00-00-00" Then
-                                    LogModelManquant("Le modèle [" & Verif & ", mac: " & MacFound & "] n'existe pas dans la base MIB" & Environment.NewLine)
+                                    LogModelManquant("Le modèle [" & Modele & ", mac: " & MacFound & "] n'existe pas dans la base MIB" & Environment.NewLine)
                                 End If
 
                             Else
@@ -542,9 +529,7 @@ Partial Public Class config
     Private Sub TableauImp_NodeDoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TableauImp.NodeDoubleClick
 
         If TableauImp.SelectedNode.Cells.GetByColumnName("IPAdresse").Images.ImageIndex <> 0 And Not TableauImp.SelectedNode.SelectedCell.ColumnHeader.Name = "Localisation" Then
-            Dim web As String
-            web = "http://" & TableauImp.SelectedNode.Cells.GetByColumnName("IPAdresse").Text
-            Process.Start(web)
+            Process.Start("http://" & TableauImp.SelectedNode.Cells.GetByColumnName("IPAdresse").Text)
         End If
 
     End Sub
@@ -565,11 +550,11 @@ Partial Public Class config
         ' its last whole value.
         If Not System.Text.RegularExpressions.Regex.IsMatch(If(ScanIPdebut.Value, ""), "^\d+\.\d+\.\d+\.\d+$") Then Exit Sub
         ChiffreDebutPlageScan = CType(ScanIPdebut.Value.Split("."c).GetValue(3), Integer)
-        IpLocale = CType(ScanIPdebut.Value.Split("."c).GetValue(0) & "." & ScanIPdebut.Value.Split("."c).GetValue(1) & "." & ScanIPdebut.Value.Split("."c).GetValue(2) & ".", String)
+        IpLocale = ScanIPdebut.Value.Split("."c).GetValue(0) & "." & ScanIPdebut.Value.Split("."c).GetValue(1) & "." & ScanIPdebut.Value.Split("."c).GetValue(2) & "."
     End Sub
     Private Sub ScanIPdebut_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPdebut.Validated
 
-        If Not ScanIPdebut.Value.EndsWith("." & CType(1, String)) Then
+        If Not ScanIPdebut.Value.EndsWith(".1") Then
             ParamIpDebut = ScanIPdebut.Value
             EnregistrerListeParametres()
         Else
@@ -595,7 +580,7 @@ Partial Public Class config
     Private Sub ScanIPfin_Validated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ScanIPfin.Validated
 
         ' An end address ending in "254" is saved as "", and any other end address is stored.
-        If Not ScanIPfin.Value.EndsWith(CType(254, String)) Then
+        If Not ScanIPfin.Value.EndsWith("254") Then
             ParamIpFin = ScanIPfin.Value
             EnregistrerListeParametres()
         Else
@@ -651,8 +636,8 @@ Partial Public Class config
                 Dim fichierxml As New XmlDocument
                 Dim element As XmlNode
                 Dim parent As XmlNode
-                Dim ActMacFound As Boolean = False
-                Dim ModifMacFound As Boolean = False
+                Dim MarqueTrouvee As Boolean = False
+                Dim MarqueModifiee As Boolean = False
 
                 'charge le fichier xml
                 fichierxml.XmlResolver = Nothing
@@ -664,7 +649,7 @@ Partial Public Class config
                     ' Checked differs from it are written, and Tag must be set before the popup
                     ' first closes.
                     If Not node.Checked.ToString = node.Tag.ToString Then
-                        ActMacFound = False
+                        MarqueTrouvee = False
 
                         ' The node text is matched exactly against the element name under each
                         ' root, so a brand's label must equal its element name.
@@ -678,13 +663,13 @@ Partial Public Class config
                                             element.Attributes.Item(0).Value = "False"
                                         End If
 
-                                        ActMacFound = True
-                                        ModifMacFound = True
+                                        MarqueTrouvee = True
+                                        MarqueModifiee = True
                                         Exit For
                                     End If
                                 End If
                             Next
-                            If ActMacFound Then
+                            If MarqueTrouvee Then
                                 Exit For
                             End If
                         Next
@@ -698,7 +683,7 @@ Partial Public Class config
                 ' The file is saved even when no brand changed.
                 fichierxml.Save(adresseMarques)
 
-                If ModifMacFound Then
+                If MarqueModifiee Then
                     ' The file is renamed in the same folder to ConfigMac_<client code>.xml, but
                     ' only after a flag was written.
                     My.Computer.FileSystem.RenameFile(adresseMarques, "ConfigMac_" & CodeCli.Text & ".xml")

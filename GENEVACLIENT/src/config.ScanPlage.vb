@@ -24,7 +24,7 @@ Partial Public Class config
             Dim pingSender As New System.Net.NetworkInformation.Ping()
             Dim Oui As String = Nothing
             Dim CommunauteLecture As String = "public"
-            Dim CommunauteEcriture As String = Nothing
+            Dim OidModele As String = Nothing
             Dim SnmpType As String = "v2"
             Dim DriverDetection As Boolean = True
 
@@ -81,7 +81,7 @@ Partial Public Class config
                                                 ' roles.
                                                 CommunauteLecture = node3.Attributes.Item(2).Value
                                                 SnmpType = node3.Attributes.Item(1).Value
-                                                CommunauteEcriture = node3.Attributes.Item(0).Value
+                                                OidModele = node3.Attributes.Item(0).Value
                                                 PresenceMac = True
                                                 Exit For
 
@@ -107,7 +107,7 @@ Partial Public Class config
 
                     ' For a String, "<> Nothing" is false for an empty string too. So a matched
                     ' entry with an empty index-0 attribute is skipped like no match.
-                    If PresenceMac And CommunauteEcriture <> Nothing Then
+                    If PresenceMac And OidModele <> Nothing Then
 
                         ' PresenceMac is reused here. From now on it means the device is already
                         ' listed with the same hardware address.
@@ -146,15 +146,14 @@ Partial Public Class config
 
                         If Not PresenceMac Then
 
-                            Dim Msg As String = Nothing
+                            Dim Modele As String = Nothing
                             Dim VersionSnmp As SnmpSharpNet.SnmpVersion = SnmpVersion.Ver2
-                            Dim host As String = Ip
-                            Dim RequeteO(0) As String
+                            Dim RequeteOid(0) As String
                             Dim Result As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType)
                             ' The index-0 attribute from the brands file is the OID requested.
-                            RequeteO(0) = CommunauteEcriture
+                            RequeteOid(0) = OidModele
 
-                            Dim snmp As New SimpleSnmp(host, CommunauteLecture)
+                            Dim snmp As New SimpleSnmp(Ip, CommunauteLecture)
                             ' Here the scan goes on after an invalid hostname or community. The
                             ' automatic scan returns at this point instead.
                             If Not snmp.Valid Then erreur("- Erreur x024 Invalid hostname/community " & Date.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -171,31 +170,31 @@ Partial Public Class config
 
                             ' If this returns Nothing, the same request is sent once more below.
                             ' If both fail, nothing is added.
-                            Result = snmp.Get(VersionSnmp, RequeteO)
+                            Result = snmp.Get(VersionSnmp, RequeteOid)
 
                             If Not Result Is Nothing Then
 
                                 For Each oidValuePair As KeyValuePair(Of Oid, AsnType) In Result
 
                                     ' Only the first returned value is used.
-                                    Msg = oidValuePair.Value.ToString
+                                    Modele = oidValuePair.Value.ToString
 
                                     ' The model is cut at the first separator found, checked in
                                     ' order ';', '/', "version". For example "Laser 500; PS" gives
                                     ' "Laser 500", and "Laser 500/PCL" gives "Laser 500". With
                                     ' "version", the cut is before that word, so "Laser 500
                                     ' version 2" gives "Laser 500".
-                                    If Msg.Contains(";") Then
+                                    If Modele.Contains(";") Then
 
-                                        Msg = Msg.Split(";").GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split(";").GetValue(0).ToString.TrimEnd(" ")
 
-                                    ElseIf Msg.Contains("/") Then
+                                    ElseIf Modele.Contains("/") Then
 
-                                        Msg = Msg.Split("/").GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split("/").GetValue(0).ToString.TrimEnd(" ")
 
-                                    ElseIf Msg.Contains("version") Then
+                                    ElseIf Modele.Contains("version") Then
 
-                                        Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                     Else
 
@@ -211,7 +210,7 @@ Partial Public Class config
 
                                     ' An unchecked brand whose text appears in the model, ignoring
                                     ' case, blocks the device. Checked brands never block.
-                                    If Not ListeM.Cells(0).Checked And Msg.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
+                                    If Not ListeM.Cells(0).Checked And Modele.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
 
                                         DriverDetection = False
                                         Exit For
@@ -222,32 +221,32 @@ Partial Public Class config
 
                                 If DriverDetection Then
 
-                                    Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                    Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Modele, CommunauteLecture, SnmpType, "Null"})
                                     Me.Invoke(New DelegateMachineFound(AddressOf InvokeMachineFound))
 
                                 End If
 
                             Else
 
-                                Result = snmp.Get(VersionSnmp, RequeteO)
+                                Result = snmp.Get(VersionSnmp, RequeteOid)
 
                                 If Not Result Is Nothing Then
 
                                     For Each oidValuePair As KeyValuePair(Of Oid, AsnType) In Result
 
-                                        Msg = oidValuePair.Value.ToString
+                                        Modele = oidValuePair.Value.ToString
 
-                                        If Msg.Contains(";") Then
+                                        If Modele.Contains(";") Then
 
-                                            Msg = Msg.Split(";").GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split(";").GetValue(0).ToString.TrimEnd(" ")
 
-                                        ElseIf Msg.Contains("/") Then
+                                        ElseIf Modele.Contains("/") Then
 
-                                            Msg = Msg.Split("/").GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split("/").GetValue(0).ToString.TrimEnd(" ")
 
-                                        ElseIf Msg.Contains("version") Then
+                                        ElseIf Modele.Contains("version") Then
 
-                                            Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                         Else
 
@@ -261,7 +260,7 @@ Partial Public Class config
 
                                     For Each ListeM As DevComponents.AdvTree.Node In ListeMarques.Nodes
 
-                                        If Not ListeM.Cells(0).Checked And Msg.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
+                                        If Not ListeM.Cells(0).Checked And Modele.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
 
                                             DriverDetection = False
                                             Exit For
@@ -272,7 +271,7 @@ Partial Public Class config
 
                                     If DriverDetection Then
 
-                                        Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                        Me.Invoke(New DelegateAjoutNode(AddressOf InvokeAjoutNode), New Object() {Ip, MacTemp, Modele, CommunauteLecture, SnmpType, "Null"})
                                         Me.Invoke(New DelegateMachineFound(AddressOf InvokeMachineFound))
 
                                     End If
@@ -362,7 +361,7 @@ Partial Public Class config
             Dim pingSender As New System.Net.NetworkInformation.Ping()
             Dim Oui As String = Nothing
             Dim CommunauteLecture As String = "public"
-            Dim CommunauteEcriture As String = Nothing
+            Dim OidModele As String = Nothing
             Dim SnmpType As String = "v2"
             Dim DriverDetection As Boolean = True
 
@@ -399,7 +398,7 @@ Partial Public Class config
 
                                                 CommunauteLecture = node3.Attributes.Item(2).Value
                                                 SnmpType = node3.Attributes.Item(1).Value
-                                                CommunauteEcriture = node3.Attributes.Item(0).Value
+                                                OidModele = node3.Attributes.Item(0).Value
                                                 PresenceMac = True
                                                 Exit For
 
@@ -421,7 +420,7 @@ Partial Public Class config
 
                     Next
 
-                    If PresenceMac And CommunauteEcriture <> Nothing Then
+                    If PresenceMac And OidModele <> Nothing Then
 
                         PresenceMac = False
 
@@ -453,14 +452,13 @@ Partial Public Class config
 
                         If Not PresenceMac Then
 
-                            Dim Msg As String = Nothing
+                            Dim Modele As String = Nothing
                             Dim VersionSnmp As SnmpSharpNet.SnmpVersion = SnmpVersion.Ver2
-                            Dim host As String = Ip
-                            Dim RequeteO(0) As String
+                            Dim RequeteOid(0) As String
                             Dim Result As Dictionary(Of SnmpSharpNet.Oid, SnmpSharpNet.AsnType)
-                            RequeteO(0) = CommunauteEcriture
+                            RequeteOid(0) = OidModele
 
-                            Dim snmp As New SimpleSnmp(host, CommunauteLecture)
+                            Dim snmp As New SimpleSnmp(Ip, CommunauteLecture)
                             ' Returning here, the last octet still saves the list first.
                             If Not snmp.Valid Then
                                 erreur("- Erreur x025 Invalid hostname/community " & Date.Now.ToString("dd-MM-yyyy H:mm:ss") & Environment.NewLine)
@@ -478,26 +476,26 @@ Partial Public Class config
                                     VersionSnmp = SnmpVersion.Ver3
                             End Select
 
-                            Result = snmp.Get(VersionSnmp, RequeteO)
+                            Result = snmp.Get(VersionSnmp, RequeteOid)
 
 
                             If Not Result Is Nothing Then
 
                                 For Each oidValuePair As KeyValuePair(Of Oid, AsnType) In Result
 
-                                    Msg = oidValuePair.Value.ToString
+                                    Modele = oidValuePair.Value.ToString
 
-                                    If Msg.Contains(";") Then
+                                    If Modele.Contains(";") Then
 
-                                        Msg = Msg.Split(";").GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split(";").GetValue(0).ToString.TrimEnd(" ")
 
-                                    ElseIf Msg.Contains("/") Then
+                                    ElseIf Modele.Contains("/") Then
 
-                                        Msg = Msg.Split("/").GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split("/").GetValue(0).ToString.TrimEnd(" ")
 
-                                    ElseIf Msg.Contains("version") Then
+                                    ElseIf Modele.Contains("version") Then
 
-                                        Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                        Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                     Else
 
@@ -511,7 +509,7 @@ Partial Public Class config
 
                                 For Each ListeM As DevComponents.AdvTree.Node In ListeMarques.Nodes
 
-                                    If Not ListeM.Cells(0).Checked And Msg.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
+                                    If Not ListeM.Cells(0).Checked And Modele.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
 
                                         DriverDetection = False
                                         Exit For
@@ -522,31 +520,31 @@ Partial Public Class config
 
                                 If DriverDetection Then
 
-                                    Me.Invoke(New DelegateAjoutNodeAuto(AddressOf InvokeAjoutNodeAuto), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                    Me.Invoke(New DelegateAjoutNodeAuto(AddressOf InvokeAjoutNodeAuto), New Object() {Ip, MacTemp, Modele, CommunauteLecture, SnmpType, "Null"})
 
                                 End If
 
                             Else
 
-                                Result = snmp.Get(VersionSnmp, RequeteO)
+                                Result = snmp.Get(VersionSnmp, RequeteOid)
 
                                 If Not Result Is Nothing Then
 
                                     For Each oidValuePair As KeyValuePair(Of Oid, AsnType) In Result
 
-                                        Msg = oidValuePair.Value.ToString
+                                        Modele = oidValuePair.Value.ToString
 
-                                        If Msg.Contains(";") Then
+                                        If Modele.Contains(";") Then
 
-                                            Msg = Msg.Split(";").GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split(";").GetValue(0).ToString.TrimEnd(" ")
 
-                                        ElseIf Msg.Contains("/") Then
+                                        ElseIf Modele.Contains("/") Then
 
-                                            Msg = Msg.Split("/").GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split("/").GetValue(0).ToString.TrimEnd(" ")
 
-                                        ElseIf Msg.Contains("version") Then
+                                        ElseIf Modele.Contains("version") Then
 
-                                            Msg = Msg.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
+                                            Modele = Modele.Split({"version"}, StringSplitOptions.None).GetValue(0).ToString.TrimEnd(" ")
 
                                         Else
 
@@ -560,7 +558,7 @@ Partial Public Class config
 
                                     For Each ListeM As DevComponents.AdvTree.Node In ListeMarques.Nodes
 
-                                        If Not ListeM.Cells(0).Checked And Msg.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
+                                        If Not ListeM.Cells(0).Checked And Modele.ToUpper.Contains(ListeM.Cells(0).Text.ToUpper) Then
 
                                             DriverDetection = False
                                             Exit For
@@ -571,7 +569,7 @@ Partial Public Class config
 
                                     If DriverDetection Then
 
-                                        Me.Invoke(New DelegateAjoutNodeAuto(AddressOf InvokeAjoutNodeAuto), New Object() {Ip, MacTemp, Msg, CommunauteLecture, SnmpType, "Null"})
+                                        Me.Invoke(New DelegateAjoutNodeAuto(AddressOf InvokeAjoutNodeAuto), New Object() {Ip, MacTemp, Modele, CommunauteLecture, SnmpType, "Null"})
 
                                     End If
 

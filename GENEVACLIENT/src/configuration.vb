@@ -62,7 +62,7 @@ Partial Public Class config
                 Dim NbMibsEnvoyés As Integer = 0
 
                 Dim NomFichierList_MIB As String
-                Dim opt As String = "public"
+                Dim Communaute As String = "public"
                 Dim result As Dictionary(Of Oid, AsnType)
                 Dim oid As New Oid("1")
 
@@ -72,7 +72,7 @@ Partial Public Class config
                 definitelyLastOid = oid
                 KeepGoing = True
 
-                Dim agent2 As New SimpleSnmp(AdresseSnmp, opt)
+                Dim agent2 As New SimpleSnmp(AdresseSnmp, Communaute)
 
                 If Not agent2.Valid Then
                     execution = False
@@ -380,7 +380,6 @@ Partial Public Class config
                 ' SNMP version, community.
                 If elemList.Item(0).Attributes.Count = 5 Then
                     AdresseSnmp = elemList.Item(0).Attributes.Item(0).Value
-                    Dim xNomMachine As String = elemList.Item(0).Attributes.Item(1).Value
                     OidDepart = elemList.Item(0).Attributes.Item(2).Value
                     VersionSnmp = elemList.Item(0).Attributes.Item(3).Value
                     CommunauteSnmp = elemList.Item(0).Attributes.Item(4).Value
@@ -533,7 +532,7 @@ Partial Public Class config
         NodeReturn.Cells.Add(New Cell(SnmpTypeX))
         NodeReturn.Cells.Add(New Cell(MarqueX))
 
-        Return (NodeReturn)
+        Return NodeReturn
 
     End Function
 
@@ -550,7 +549,7 @@ Partial Public Class config
         Else
             NodeReturn.CheckState = CheckState.Unchecked
         End If
-        Return (NodeReturn)
+        Return NodeReturn
     End Function
 
     'Procedure pour enregistrer la liste des équipements
