@@ -1,4 +1,4 @@
-' C1: the start as Sub Main makes it.
+' The start as Sub Main makes it.
 Public Class DemarrageTests
 
     Shared Sub PreparerMachinesEtMarques()
@@ -10,7 +10,7 @@ Public Class DemarrageTests
     End Sub
 
     <Fact>
-    Sub C1_MachinesEtMarquesChargees()
+    Sub MachinesEtMarquesChargees()
         Using C As New Client(AddressOf PreparerMachinesEtMarques)
             Dim Tableau = C.Fenetre.TableauImp
             Assert.Equal(2, C.Sur(Function() Tableau.Nodes.Count))
@@ -26,7 +26,7 @@ Public Class DemarrageTests
     End Sub
 
     <Fact>
-    Sub C1_ListeAbimeeRestaureeDepuisSave()
+    Sub ListeAbimeeRestaureeDepuisSave()
         Using C As New Client(Sub()
                                   File.WriteAllText(Path.Combine(Client.Commun, "Machines", "ListeMachines.xml"), "<ArrayOfMachines/>")
                                   Client.Ecrire(Path.Combine(Client.Geneva, "save", "ListeMachines.xml"), New List(Of Machines) From {

@@ -1,4 +1,4 @@
-' C2-C5, C21-C26: the window and its settings, each handler reached as its control raises it.
+' The window and its settings, each handler reached as its control raises it.
 Imports System.Reflection
 Imports Microsoft.Win32
 
@@ -53,7 +53,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C2_MotDePasseIconeFermeture()
+    Sub MotDePasseIconeFermeture()
         Dim C As New Client
         Dim F = C.Fenetre
         Try
@@ -91,7 +91,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C3_ChampsEnregistresEnLesQuittant()
+    Sub ChampsEnregistresEnLesQuittant()
         Using C As New Client
             Dim F = C.Fenetre
             C.Sur(Sub()
@@ -121,7 +121,7 @@ Public Class FenetreTests
     End Sub
 
     <Theory, InlineData("FTP"), InlineData("SFTP")>
-    Sub C4_ValiderEnregistreEtEnvoie(TypeFTP As String)
+    Sub ValiderEnregistreEtEnvoie(TypeFTP As String)
         Dim Distant = Path.Combine(Client.Serveur, "MARQUES", "ConfigMac_" & Client.Code & ".xml")
         File.Delete(Distant)
         Dim Run = Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
@@ -145,7 +145,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C5_TypeDeConnexion()
+    Sub TypeDeConnexion()
         Using C As New Client
             Dim F = C.Fenetre
             C.Sur(Sub() F.FTPSecurite.SelectedIndex = 3)
@@ -156,7 +156,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C21_PlageDeScan()
+    Sub PlageDeScan()
         Using C As New Client
             Dim F = C.Fenetre
             Dim Champ = GetType(config).GetField("ChiffreFinPlageScan", BindingFlags.Instance Or BindingFlags.NonPublic)
@@ -187,7 +187,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C22_Interrupteurs()
+    Sub Interrupteurs()
         Using C As New Client
             Dim F = C.Fenetre
             ' Weakening asks first; No keeps the switch on.
@@ -208,7 +208,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C22_ProxyEnregistreRevientAuRedemarrage()
+    Sub ProxyEnregistreRevientAuRedemarrage()
         Dim Copie = Path.GetTempFileName
         Using C As New Client
             Dim F = C.Fenetre
@@ -231,7 +231,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C23_ImportEtExport()
+    Sub ImportEtExport()
         Dim Bureau = Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory)
         Dim Copie = Path.Combine(Bureau, "ListeMachines.xml"), Liste = Path.Combine(Client.Commun, "Machines", "ListeMachines.xml")
         Dim Fichier = Path.Combine(Path.GetTempPath, "import-c23.xml"), Abime = Path.Combine(Path.GetTempPath, "abime-c23.xml")
@@ -263,7 +263,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C24_C25_LogEtAssistance()
+    Sub LogEtAssistance()
         Dim Trace = Path.Combine(Path.GetTempPath, "c24-trace.txt")
         Dim Support = Path.Combine(Application.StartupPath, "support")
         File.Delete(Trace)
@@ -297,7 +297,7 @@ Public Class FenetreTests
     End Sub
 
     <Fact>
-    Sub C26_BullesEtLicencie()
+    Sub BullesEtLicencie()
         Using C As New Client
             Dim F = C.Fenetre
             Dim Fenetre = GetType(ToolTip).GetField("tooltip_window", BindingFlags.Instance Or BindingFlags.NonPublic)

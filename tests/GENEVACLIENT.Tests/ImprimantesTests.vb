@@ -1,4 +1,4 @@
-' C10-C16, C20: the printer list against the SNMP agents on 127.0.0.2-5; GetMac of the client.
+' The printer list against the SNMP agents on 127.0.0.2-5; GetMac of the client.
 ' Loopback addresses have MAC 00-00-00-00-00-00, so the brand file's enabled KYOCERA carries 00-00-00.
 Imports System.Reflection
 
@@ -57,7 +57,7 @@ Public Class ImprimantesTests
     End Function
 
     <Fact>
-    Sub C10_DetectionSurLaPlageComplete()
+    Sub DetectionSurLaPlageComplete()
         Using C = Demarrer({"127.0.1.5 00-00-00-00-00-00"}, "127.0.0.1")
             Dim F = C.Fenetre
             C.Sur(Sub() F.DetectionMachine.PerformClick())
@@ -92,7 +92,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C10_ErreurSurLaDerniereAdresseRendLaDetection()
+    Sub ErreurSurLaDerniereAdresseRendLaDetection()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00"}, IpFin:="127.0.0.5")
             ' A brand entry without its OID, version and community: each answering address fails.
             File.WriteAllText(Marques, "<Marques><KYOCERA Active=""True""><Mac>00-00-00</Mac></KYOCERA></Marques>")
@@ -104,7 +104,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C11_ScanMensuelAutomatique()
+    Sub ScanMensuelAutomatique()
         Using C = Demarrer({"127.0.0.3 00-1B-A9-12-34-56"}, IpFin:="127.0.0.5", Mois:="13")
             Dim F = C.Fenetre
             C.Sur(Sub() Lever(F.Timer1, "Tick"))
@@ -115,7 +115,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C12_AjoutParIP()
+    Sub AjoutParIP()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00"})
             Dim F = C.Fenetre
             ' Brand file's OID (hrDeviceDescr, v2).
@@ -140,7 +140,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C13_LocalisationNettoyeeEtEnregistree()
+    Sub LocalisationNettoyeeEtEnregistree()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00"})
             C.Sur(Sub() C.Fenetre.TableauImp.Nodes(0).BeginEdit(3, ""))
             Assert.Null(Saisir(C, " Salle réunion 2!"))
@@ -150,7 +150,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C14_SuppressionBoutonEtTouche()
+    Sub SuppressionBoutonEtTouche()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00", "127.0.0.3 00-00-00-00-00-00", "127.0.0.4 00-00-00-00-00-00"})
             Dim F = C.Fenetre
             C.Sur(Sub()
@@ -168,7 +168,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C15_PingDeLaListe()
+    Sub PingDeLaListe()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00", "127.0.0.9 00-00-00-00-00-00"})
             C.Sur(Sub() C.Fenetre.PingListe.PerformClick())
             Client.Attendre(Function() Lignes(C).All(Function(L) L.EndsWith("|1")))
@@ -184,7 +184,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C16_PageWebSurDoubleClic()
+    Sub PageWebSurDoubleClic()
         ' Mono runs a URL found as a program on PATH (its xdg-open fallback never starts): http:/127.0.0.3 there records its call.
         Dim Dossier = Path.Combine(Path.GetTempPath, "geneva-web")
         Dim Recu = Path.Combine(Dossier, "recu")
@@ -211,7 +211,7 @@ Public Class ImprimantesTests
     End Sub
 
     <Fact>
-    Sub C20_ListeDesMarquesEnregistree()
+    Sub ListeDesMarquesEnregistree()
         Using C = Demarrer({"127.0.0.2 00-00-00-00-00-00"})
             Dim L = C.Fenetre.ListeMarques
             C.Sur(Sub()

@@ -1,4 +1,5 @@
-' C6-C9, C17-C19 and the brand download at start: the jobs that talk to the local servers.
+' The jobs that talk to the local servers: connection test, reports, timers, MIB walks, remote
+' requests and the brand download at start.
 Imports System.Reflection
 Imports System.Security.Cryptography
 
@@ -68,7 +69,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C6_TestDeConnexion()
+    Sub TestDeConnexion()
         Deposer()
         Using C As New Client(Machines())
             Dim Attendus = {"FTP: OK", "FTP: OK", "FTP: OK", "SFTP: OK"}
@@ -101,7 +102,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C7_TesterEtEnvoyerEnFTP()
+    Sub TesterEtEnvoyerEnFTP()
         Deposer()
         Using C As New Client(Machines())
             Dim Log = Messages(C, Sub() C.Fenetre.TestEnvDonnees.PerformClick(), "3/3", 60)
@@ -120,14 +121,14 @@ Public Class ServeurTests
             Assert.Contains("<Serie>W3R9Z01234</Serie>", Rapport)
             Assert.Contains("<Compteur>184233</Compteur>", Rapport)
             Assert.Contains("<Alerte>Paper jam in cassette 2</Alerte>", Rapport)
-            ' The unknown model: logged, and its walk sent (C17).
+            ' The unknown model: logged, and its walk sent.
             Assert.Contains("Canon iR-ADV C5535", File.ReadAllText(Directory.GetFiles(Path.Combine(Client.Geneva, "logModelsManquant")).Single))
             Assert.Contains("1.3.6.1.2.1.1.1.0;OctetString;Canon iR-ADV C5535 version 10.02;", Attendu("MIB_INCONNUS", "List_MIB_*.txt"))
         End Using
     End Sub
 
     <Fact>
-    Sub C7_TesterEtEnvoyerCrypteEnSFTP()
+    Sub TesterEtEnvoyerCrypteEnSFTP()
         Deposer()
         Using C As New Client(Machines(P:=Params("SFTP", "1")), "SFTP")
             Dim Log = Messages(C, Sub() C.Fenetre.TestEnvDonnees.PerformClick(), "3/3", 60)
@@ -143,7 +144,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C7_EchecsSignalesSansBloquerNiPerdreLeRapport()
+    Sub EchecsSignalesSansBloquerNiPerdreLeRapport()
         Deposer("MIBV5/MIB512.xml", "")
         Using C As New Client(Machines())
             ' An empty MIB database and none before: no report, and the test can be run again.
@@ -159,7 +160,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C8_EnvoiDepuisLeMenuSansMessage()
+    Sub EnvoiDepuisLeMenuSansMessage()
         Deposer()
         Using C As New Client(Machines())
             Dim Avant = C.Sur(Function() C.Fenetre.AffichLogTest.Text)
@@ -170,7 +171,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C9_TimerMensuelEtTimerCheck()
+    Sub TimerMensuelEtTimerCheck()
         Deposer()
         Dim Mois = DateTime.Now.AddMonths(-1).ToString("M-yyyy")
         Using C As New Client(Sub()
@@ -205,7 +206,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C17_EnvoiMibParClicDroit()
+    Sub EnvoiMibParClicDroit()
         Deposer()
         Using C As New Client(Machines())
             C.Sur(Sub()
@@ -221,7 +222,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C18_DemandeMibDistante()
+    Sub DemandeMibDistante()
         Deposer("MIB_RECUP_MANUEL/" & Client.Code & ".xml", "<Demande><Machine ip=""127.0.0.4"" nom=""Canon"" oid=""1.3.6.1.2.1.1"" version=""v1"" communaute=""public""/></Demande>")
         Using C As New Client(Machines())
             C.Sur(Sub() C.Fenetre.EnvoiDonnees.PerformClick())
@@ -233,7 +234,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C18_DemandeMalFormeeSupprimeeSansTraitement()
+    Sub DemandeMalFormeeSupprimeeSansTraitement()
         Deposer("MIB_RECUP_MANUEL/" & Client.Code & ".xml", "<Demande><Machine ip=""127.0.0.4""/></Demande>")
         Using C As New Client(Machines())
             C.Sur(Sub() C.Fenetre.EnvoiDonnees.PerformClick())
@@ -244,7 +245,7 @@ Public Class ServeurTests
     End Sub
 
     <Fact>
-    Sub C19_ModificationDistante()
+    Sub ModificationDistante()
         Deposer("MODIFICATION/" & Client.Code & ".xml", "<Modif><Client code=""CLI43"" ville=""LYON"" mail=""x@y.fr""/>" &
                 "<Machine ip=""127.0.0.2"" loc=""Hall"" modele=""TASKalfa 3253ci""/><Parametre crypt=""1"" scan=""1"" anonyme=""0""/></Modif>")
         Using C As New Client(Machines())

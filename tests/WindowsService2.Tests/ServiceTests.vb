@@ -1,4 +1,4 @@
-' Tests of the service's jobs (S1-S6 in JOBS.md), through ModuleService as Service1 joins it.
+' Tests of the service's jobs, through ModuleService as Service1 joins it.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class ServiceTests
@@ -57,7 +57,7 @@ Public Class ServiceTests
     End Function
 
     <Fact>
-    Sub S1_ParametresChargesAvecLaPlageDeScan()
+    Sub ParametresChargesAvecLaPlageDeScan()
         EcrireParametres("127.0.0.2", "127.0.0.5", "FTP")
         Assert.Equal("OK", RecupListeParametres())
         Assert.Equal("CLI42", ParamCodeCli)
@@ -73,13 +73,13 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Sub S1_ParametresManquantsJournalises()
+    Sub ParametresManquantsJournalises()
         Assert.Equal("NG", RecupListeParametres())
         Assert.Contains("Parametres.xml", Journal())
     End Sub
 
     <Fact>
-    Sub S2_FichierIDDecrypteEtLigneChoisieParTypeFTP()
+    Sub FichierIDDecrypteEtLigneChoisieParTypeFTP()
         EcrireParametres("127.0.0.2", "127.0.0.5", "SFTP")
         RecupListeParametres()
         EcrireID("CLI42", "Mötdepässe")
@@ -107,7 +107,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Sub S2_FichierIDIndecryptableOuManquantJournalise()
+    Sub FichierIDIndecryptableOuManquantJournalise()
         EcrireParametres("127.0.0.2", "127.0.0.5", "FTP")
         RecupListeParametres()
         Assert.Equal("NG", RecupListeID())
@@ -118,7 +118,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Sub S3_SeulesLesMarquesActiveesSontChargees()
+    Sub SeulesLesMarquesActiveesSontChargees()
         File.WriteAllText(Path.Combine(Geneva, "MARQUES", "ConfigMac.xml"),
             "<Marques><!-- liste --><KONICA_MINOLTA Active=""True""/><RICOH Active=""False""/><CANON Active=""True""/></Marques>")
         Assert.Equal("OK", ChargementListeMarque())
@@ -126,7 +126,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Sub S4_ListeMachinesChargeeEtEnregistree()
+    Sub ListeMachinesChargeeEtEnregistree()
         Assert.Equal("NG", RecupListeMachine())
         Assert.Contains("ListeMachines.xml", Journal())
 
@@ -142,7 +142,7 @@ Public Class ServiceTests
     <InlineData("SSL")>
     <InlineData("TLS")>
     <InlineData("SFTP")>
-    Sub S5_ConnexionAuServeurJournalisee(TypeFTP As String)
+    Sub ConnexionAuServeurJournalisee(TypeFTP As String)
         EcrireParametres("127.0.0.2", "127.0.0.5", TypeFTP)
         Dim Service As New ServiceSousTest
         EcrireID("CLI42")
@@ -152,7 +152,7 @@ Public Class ServiceTests
     End Sub
 
     <Fact>
-    Sub S6_ArretEnregistreMachinesEtParametres()
+    Sub ArretEnregistreMachinesEtParametres()
         EcrireParametres("127.0.0.2", "127.0.0.5", "FTP")
         Ecrire("Machines/ListeMachines.xml", New List(Of Machines) From {
             New Machines("127.0.0.3", "00-1B-A9-12-34-57", "MP C3004", "Compta", "public", "Manuel", "01-12-2026", "v1", "RICOH")})
