@@ -200,7 +200,7 @@ Public Class Crypto
     End Function
 
 
-    Public Shared Function Decrypt(ByVal FileXmlToDerypt As String, ByVal CodeCliX As String) As String
+    Public Shared Function Decrypt(ByVal FileXmlToDecrypt As String, ByVal CodeCliX As String) As String
         Dim resultat As String
         Try
             Dim CodeCli As String
@@ -221,7 +221,7 @@ Public Class Crypto
 
             'lecture
             reader = New XmlSerializer(GetType(List(Of ParamConnexion)))
-            Using file As New System.IO.StreamReader(FileXmlToDerypt, System.Text.Encoding.UTF8)
+            Using file As New System.IO.StreamReader(FileXmlToDecrypt, System.Text.Encoding.UTF8)
                 myPara = CType(reader.Deserialize(file), List(Of ParamConnexion))
             End Using
 

@@ -355,7 +355,7 @@ Partial Public Class config
                         End Using
                     Else
                         Using ftpTest As New Ftp
-                            AddHandler ftpTest.ServerCertificateValidate, AddressOf ValidateCerificate
+                            AddHandler ftpTest.ServerCertificateValidate, AddressOf ValidateCertificate
 
                             If MonType = "FTP" Then
                                 ftpTest.Connect(IpServ.Text, PortServ.Text, False)

@@ -65,8 +65,8 @@ Partial Public Class config
     ''' </summary>
     Private Sub threadRecupNewMibFTP(ByVal methode)
 
-        '0 = Automatique
-        '1 = Manuel
+        '"auto" = Automatique
+        '"manuel" = Manuel
         Dim ErrDownFile As Boolean = False
         Dim methodman As String
         methodman = methode

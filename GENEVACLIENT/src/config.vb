@@ -33,7 +33,7 @@ Partial Public Class config
     ''' IsValid set to True, so any policy error, such as a name mismatch, an untrusted chain or a
     ''' missing certificate, rejects the connection.
     ''' </summary>
-    Private Sub ValidateCerificate(ByVal sender As Object,
+    Private Sub ValidateCertificate(ByVal sender As Object,
                                    ByVal e As Limilabs.FTP.Client.ServerCertificateValidateEventArgs)
 
         ' SslPolicyErrors is a flags value. None means no error bit is set, so one error bit of

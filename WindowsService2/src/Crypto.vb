@@ -109,8 +109,8 @@ Public Class Crypto
             Dim Buffer As Byte()
             Dim CrypteMemo As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
-            Using xmlSearializeRead As New StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\ID\" & FileXmlToEncrypt, Encoding.UTF8)
-                CrypteMemo = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
+            Using xmlSerializeRead As New StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData) & "\Geneva\ID\" & FileXmlToEncrypt, Encoding.UTF8)
+                CrypteMemo = CType(xmlConnexion.Deserialize(xmlSerializeRead), List(Of ParamConnexion))
             End Using
 
             DES.Key = MD5Hash(CodeCliInitial)
@@ -181,7 +181,7 @@ Public Class Crypto
             Return "NG"
         End Try
     End Function
-    Public Shared Function Decrypt(FileXmlToDerypt As String, CodeCliX As String) As String
+    Public Shared Function Decrypt(FileXmlToDecrypt As String, CodeCliX As String) As String
 
         Try
 
@@ -198,8 +198,8 @@ Public Class Crypto
             Dim idxMin As Integer
             Dim SauvegardeCrypt As New List(Of ParamConnexion)
             Dim xmlConnexion As New Xml.Serialization.XmlSerializer(GetType(List(Of ParamConnexion)))
-            Using xmlSearializeRead As New StreamReader(FileXmlToDerypt, Encoding.UTF8)
-                SauvegardeCrypt = CType(xmlConnexion.Deserialize(xmlSearializeRead), List(Of ParamConnexion))
+            Using xmlSerializeRead As New StreamReader(FileXmlToDecrypt, Encoding.UTF8)
+                SauvegardeCrypt = CType(xmlConnexion.Deserialize(xmlSerializeRead), List(Of ParamConnexion))
             End Using
 
             Dim i As Integer
