@@ -29,6 +29,8 @@ Public Class DemarrageTests
     Sub ListeAbimeeRestaureeDepuisSave()
         Using C As New Client(Sub()
                                   File.WriteAllText(Path.Combine(Client.Commun, "Machines", "ListeMachines.xml"), "<ArrayOfMachines/>")
+                                  ' A brand file, so that no brand download at start outlives this short test.
+                                  File.WriteAllText(Path.Combine(Client.Geneva, "MARQUES", "ConfigMac.xml"), "<Marques/>")
                                   Client.Ecrire(Path.Combine(Client.Geneva, "save", "ListeMachines.xml"), New List(Of Machines) From {
                                       New Machines("127.0.0.4", "00-00-00-00-00-00", "Canon iR-ADV C5535", "Direction", "public", "Manuel", "01-12-2026", "v1", "CANON")})
                               End Sub)
